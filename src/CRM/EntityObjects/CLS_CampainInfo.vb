@@ -1,0 +1,23 @@
+Namespace CRM.EntityObjects
+
+    Public Class CLS_CampainInfo
+
+
+        ''' <summary>
+        ''' Id is Long here, while the other entities use Integer keys.
+        ''' </summary>
+        Public Property Id As Long
+        Public Property Name As String = String.Empty
+        Public Property Description As String = String.Empty
+
+
+        Public Class FieldName
+            Public Const Id As String = "num_doc"
+            Public Const Name As String = "Name"
+            Public Const Description As String = "Description"
+        End Class
+
+    End Class
+
+
+End Namespace

@@ -1,0 +1,372 @@
+Imports LORVAVEX.PROCNASA
+Imports LORVAVEX.PROCNASA.DataAccess
+Imports System.Drawing
+Imports System.Windows.Forms
+
+Namespace eBook
+Partial Public Class CLS_INTERNALBOOKSTRUCT
+    ''' <summary>
+    ''' Counts character fields so each one gets its own letter. Chr(65 + 0) is "A" and Chr(65 + 7)
+    ''' is "H".
+    ''' </summary>
+    Private Property conta_letra As Integer = 0
+
+    ''' <summary>
+    ''' Entry point for one book. A fresh instance is created on every call, so the character-field
+    ''' letter counter starts at zero each time. A book with an active document row is updated and
+    ''' any other is created. Errors are shown to the user and not rethrown.
+    ''' </summary>
+    Public Shared Sub checkBookStruct(ByVal bookName As String)
+        Dim objAuxiliar As New CLS_INTERNALBOOKSTRUCT
+        Try
+            If Not PROCNASA.[GLOBAL].CONFIG Is Nothing AndAlso PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK <> String.Empty Then
+                ' getInternalBookId returns 0 when it shows a message instead of reading a value,
+                ' because the function then ends without a Return. A configuration or query
+                ' failure therefore leads to the create path.
+                If getInternalBookId(bookName) > 0 Then
+                    objAuxiliar.updateInternalBook(bookName)
+                Else
+                    objAuxiliar.createInternalBook(bookName)
+                End If
+            Else
+                MessageBox.Show("Configure la conexión a la(s) base(s) de datos.", "Estructura de libro", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The steps must run in this order. The template id becomes the block's CVE_DOC, and both ids
+    ''' must exist before fields are registered. If either insert returns zero or less, the method
+    ''' stops before anything depends on the bad id.
+    ''' </summary>
+    Public Sub createInternalBook(ByVal BookName As String)
+        Dim sqlINSERT As String
+        Dim bookBlock As CLS_BLOQUE, idbloque As Integer, id_Documento As Integer
+        Dim sqlREALIZADO = String.Empty
+        Dim sqlJurisprudencia = String.Empty
+        Try
+            If Not PROCNASA.[GLOBAL].CONFIG Is Nothing AndAlso PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK <> String.Empty Then
+                'Creamos objeto plantila
+                Dim objBook As New CLS_PLANTILLA With {
+                        .DESC_DOC = BookName
+                    }
+                'Creamos plantilla
+                id_Documento = objBook.insert()
+                If id_Documento <= 0 Then
+                    MessageBox.Show("No se pudo crear la plantilla para el documento.")
+                    Exit Sub
+                End If
+                bookBlock = New CLS_BLOQUE()
+                bookBlock.CVE_DOC = id_Documento
+                bookBlock.DES_BLOQ = BookName
+                bookBlock.INTERNO = True
+                idbloque = bookBlock.insert()
+                If idbloque <= 0 Then
+                    MessageBox.Show("No se pudo crear el bloque para el documento.")
+                    Exit Sub
+                End If
+                ' The template id is what each field control receives as ID_Plantilla.
+                updateInternalBook(BookName, id_Documento, idbloque)
+                sqlREALIZADO = getSql_CAMPOS(BookName, "BOOK_DOC")
+                sqlJurisprudencia = getSql_CAMPOS(BookName, "BOOK_DET")
+                ' The comma and field list are appended only when the list is non-empty, so an
+                ' empty structure leaves only the block's own columns. Table names carry the block
+                ' id, so block 12 gives INTERNAL_BOOK_DOC_12.
+                sqlINSERT = "INSERT INTO INTERNAL_BOOK_DOC_" & idbloque & " (" & bookBlock.sqlCamposENC & IIf(sqlREALIZADO.Trim() <> String.Empty, "," & sqlREALIZADO, String.Empty) & ")" & " VALUES ()"
+                sqlINSERT &= vbCrLf & vbTab & "INSERT INTO INTERNAL_BOOK_DET_" & idbloque & " (" & bookBlock.sqlCamposDET & IIf(sqlJurisprudencia.Trim() <> String.Empty, "," & sqlJurisprudencia, String.Empty) & ")" & " VALUES ()"
+                sqlINSERT = sqlINSERT & vbCrLf & vbTab & "CREATE TABLE INTERNAL_BOOK_DOC_" & id_Documento & "," & idbloque & " (" & vbCrLf & vbTab & "NOMBRE_CAMPO VARCHAR(150), NOMBRE_CLAVE VARCHAR(50), VALOR_CAMPO SQL_VARIANT)" & vbCrLf & vbTab & "CREATE TABLE INTERNAL_BOOK_DET_" & idbloque & " (REGISTRO_DET" & idbloque & ", NOMBRE_CAMPO VARCHAR(255), VALOR_CAMPO SQL_VARIANT)"
+                ' Every statement goes in a single call, separated by line breaks. If this throws,
+                ' the template and block rows inserted above stay in place, because this method
+                ' does not remove them.
+                SqlHelper.ExecuteNonQuery(sqlINSERT, PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+            Else
+                MessageBox.Show("Configure la conexión a la(s) base(s) de datos.", "Estructura de libro", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    Private Sub updateInternalBook(ByVal a As String, ByVal b As Integer, ByVal c As Integer)
+        insertFromConsecutivos(a, b, c)
+        getNuevosCampos(a, b, c)
+    End Sub
+
+    ''' <summary>
+    ''' Creates one control per BOOK_DOC field and lays the controls out in columns. Y grows by 20
+    ''' from 5, so the eleventh control sits at Y 205. The twelfth finds Y at 225, which exceeds
+    ''' 220, so it starts a new column at X 305, Y 5.
+    ''' </summary>
+    Private Sub insertFromConsecutivos(ByVal a As String, ByVal b As Integer, ByVal c As Integer)
+        Dim oBloqueQ As CLS_ControlBase
+        Dim X = 5, Y = 5
+        Dim tIndex = 0
+        Try
+            Dim result As DataTable = getEstructura(a, "BOOK_DOC")
+            If Not result Is Nothing AndAlso result.Rows.Count > 0 Then
+
+                For Each filEst As DataRow In result.Rows
+                    ' Rows without a name are skipped before any control is built. Rows without a
+                    ' type are skipped by the next check.
+                    If filEst("NOMBRE_CAMPO").ToString().Trim() = String.Empty Then Continue For
+                    If filEst("TIPO_VARIABLE").ToString().Trim() <> String.Empty Then
+                        Dim campo As CLS_ControlBase = New CLS_ControlBase()
+                        oBloqueQ = campo
+                        ' These base fields get fixed settings and lengths in place of the type
+                        ' mapping, so they never take a letter.
+                        If a.Trim().ToUpper = "CONSECUTIVOS" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "ID_REALIZADO" Then
+                            With oBloqueQ
+                                .TipoCampo = "N"
+                                .esCampoBase = "S"
+                                .Obligatorio = "S"
+                                .SoloLectura = "N"
+                                .Longitud = 4000
+                            End With
+                        ElseIf a.Trim().ToUpper = "CONSECUTIVOS" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "IDJURIS" Then
+                            With oBloqueQ
+                                .TipoCampo = "N"
+                                .esCampoBase = "S"
+                                .Obligatorio = "S"
+                                .SoloLectura = "N"
+                                .Longitud = 1000
+                            End With
+                        ElseIf a.Trim().ToUpper = "TIPO_DOC" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "ID_DOC" Then
+                            With oBloqueQ
+                                .TipoCampo = "N"
+                                .esCampoBase = "S"
+                                .Longitud = 500
+                            End With
+                        Else
+                            ' Types outside these lists set no TipoCampo here.
+                            Dim typeVar As String = filEst("TIPO_VARIABLE").ToString().Trim().ToLower()
+                            Select Case typeVar
+                                Case "int", "decimal", "smallint"
+                                    oBloqueQ.TipoCampo = "N"
+                                Case "datetime", "date"
+                                    oBloqueQ.TipoCampo = "D"
+                                Case "text", "varchar", "nvarchar", "char", "nchar", "ntext", "xml"
+                                    oBloqueQ.TipoCampo = "C"
+                                    ' The counter advances even if this field is later rejected or
+                                    ' its insert fails.
+                                    oBloqueQ.Letra = Chr(65 + conta_letra)
+                                    conta_letra += 1
+                            End Select
+                        End If
+                        ' campo and oBloqueQ refer to the same control.
+                        If campo.TipoCampo.Trim() <> String.Empty Then
+                            oBloqueQ.ID_Plantilla = b
+                            oBloqueQ.Nombre = filEst("NOMBRE_CAMPO").ToString().Trim()
+                            oBloqueQ.Descripcion = filEst("DESC_CAMPO").ToString().Trim()
+                            ' Tab indexes step by four, giving 0, 4, 8 and so on.
+                            oBloqueQ.TabIndex = tIndex * 4
+                            If Y > 220 Then
+                                Y = 5
+                                X += 300
+                            End If
+                            oBloqueQ.Location = New Point(X, Y)
+                            ' This is a string comparison against "H", so at most eight character
+                            ' fields fit in one block. The ninth gets "I" and is refused. The loop
+                            ' goes on, and each later character field shows the same message.
+                            If oBloqueQ.Letra <= "H" Then
+                                Dim id_campoQ = oBloqueQ.Insert()
+                                ' Position and tab index advance only after a successful insert,
+                                ' so a failed field leaves no gap in the layout.
+                                If id_campoQ > 0 Then
+                                    Y += 20
+                                    tIndex += 1
+                                End If
+                            Else
+                                MessageBox.Show("No puede agregar más de 8 combos a un control tipo bloque (Consecutivo).")
+                            End If
+                        End If
+                        oBloqueQ = Nothing
+                    End If
+                Next
+
+            End If
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A fixed catalogue of known source tables. Rows.Add is positional, so the column order set
+    ''' here must match every Add call. An unknown table or schema returns an empty table. Nothing
+    ''' is returned only when an exception occurs.
+    ''' </summary>
+    Private Function getEstructura(ByVal tableName As String, ByVal schema As String) As DataTable
+        Dim estructuraDT As New DataTable
+        Try
+            estructuraDT.Columns.Add("NOMBRE_CAMPO", GetType(String))
+            estructuraDT.Columns.Add("DESC_CAMPO", GetType(String))
+            estructuraDT.Columns.Add("TIPO_VARIABLE", GetType(String))
+            estructuraDT.Columns.Add("VALOR_CAMPO", GetType(String))
+            ' Table and schema names are matched trimmed and upper-cased.
+            Select Case tableName.Trim().ToUpper()
+                Case "CONSECUTIVOS"
+                    Select Case schema.Trim().ToUpper
+                        Case "BOOK_DOC"
+                            estructuraDT.Rows.Add("ID_TIPO_DOC", "Tipo documento", "text", String.Empty)
+                            estructuraDT.Rows.Add("ID_REALIZADO", "Realizado", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("IDJURIS", "Id. documento", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("IDCENTRO", "Id. centro", "varchar", "Funcionalidad aún no implementada")
+                        Case "BOOK_DET"
+                            estructuraDT.Rows.Add("ID_DOCTO", "Documento", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("IDNOMBRE", "Tipo de nombre", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("ID_NOMBRE", "Nombre", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("IDRELACION", "Relacionado a", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("SUBREGISTRO", "Subregistro", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("IDCALIDAD", "Calidad", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("ID_INV", "Investigado", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("IDESTADO", "Estado", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("STATUS", "Estatus", "nvarchar", String.Empty)
+                    End Select
+                Case "TIPO_DOC"
+                    Select Case schema.Trim().ToUpper
+                        Case "BOOK_DOC"
+                            estructuraDT.Rows.Add("ID_TIPO_DOC", "Tipo documento", "text", String.Empty)
+                            estructuraDT.Rows.Add("IDAREA", "Id. area", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("ID_DOC", "Id. documento", "int", "Funcionalidad aún no implementada")
+                            estructuraDT.Rows.Add("COLOREDO", "Color", "text", String.Empty)
+                        Case "BOOK_DET"
+                    End Select
+                Case "PERSONA_REL"
+                    Select Case schema.Trim().ToUpper
+                        Case "BOOK_DOC"
+                            estructuraDT.Rows.Add("PERSONA", "Persona", "text", String.Empty)
+                            estructuraDT.Rows.Add("ID_PERSONA", "Id. persona", "int", "Funcionalidad aún no implementada")
+                        Case "BOOK_DET"
+                    End Select
+                Case "CALIDAD"
+                    Select Case schema.Trim().ToUpper
+                        Case "BOOK_DOC"
+                            estructuraDT.Rows.Add("ID_CALIDAD", "Id. Calidad", "text", String.Empty)
+                            estructuraDT.Rows.Add("CALIDAD", "Calidad", "text", String.Empty)
+                            estructuraDT.Rows.Add("NUMERODEMESES", "Cat. Calidad", "text", String.Empty)
+                            estructuraDT.Rows.Add("NUMERODEDIAS", "Días hábiles", "int", "Funcionalidad aún no implementada")
+                        Case "BOOK_DET"
+                    End Select
+            End Select
+            Return estructuraDT
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Returns a flat list of name, type, value triples joined by commas. For example,
+    ''' "ID_TIPO_DOC,text,,ID_REALIZADO,int,..." shows the double comma that an empty value leaves.
+    ''' The result is empty when there are no rows or an error occurs.
+    ''' </summary>
+    Private Function getSql_CAMPOS(ByVal a As String, ByVal b As String) As String
+        Dim result As String = String.Empty
+        Dim camposDT As DataTable
+        Dim filCampos As DataRow
+        Dim sqlCAMPOS As String = String.Empty
+        Try
+            camposDT = getEstructura(a, b)
+            If Not camposDT Is Nothing AndAlso camposDT.Rows.Count > 0 Then
+                For Each filCampos In camposDT.Rows
+                    If filCampos("NOMBRE_CAMPO").ToString().Trim() = String.Empty Then Continue For
+                    If filCampos("TIPO_VARIABLE").ToString().Trim() <> String.Empty Then
+                        ' Only the first triple is written without a leading comma.
+                        result &= IIf(result.Trim() = String.Empty, filCampos("NOMBRE_CAMPO").ToString().Trim() & "," & filCampos("TIPO_VARIABLE").ToString().Trim() & "," & filCampos("VALOR_CAMPO").ToString().Trim(), "," & filCampos("NOMBRE_CAMPO").ToString().Trim() & "," & filCampos("TIPO_VARIABLE").ToString().Trim() & "," & filCampos("VALOR_CAMPO").ToString().Trim())
+                    End If
+                Next
+            End If
+            sqlCAMPOS = result
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+        Return sqlCAMPOS
+    End Function
+
+    ''' <summary>
+    ''' Single quotes in the name are doubled so the name stays inside the SQL literal. The result
+    ''' is the Integer default 0 whenever the Else branch or the Catch runs.
+    ''' </summary>
+    Public Shared Function getInternalBookId(ByVal bookName As String) As Integer
+        Try
+            If Not PROCNASA.[GLOBAL].CONFIG Is Nothing AndAlso PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK <> String.Empty Then
+                Dim objDoc = CType(SqlHelper.ExecuteScalar("SELECT CVE_DOC FROM DOCUMENTO (NOLOCK) WHERE ESTADO = 'ACTIVO' AND DESC_DOC = '" & Replace(bookName, "'", "''") & "'", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK), Integer)
+                Return objDoc
+            Else
+                MessageBox.Show("Configure la conexión a la(s) base(s) de datos.", "Estructura de libro", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Adds to an existing book only the fields not yet registered, matched by NOMBRE_CAMPO. Only
+    ''' the first active template row is read. CVE_PLA keys the consolidated fields and TIPO_BLOQ
+    ''' keys the detail fields.
+    ''' </summary>
+    Private Sub updateInternalBook(ByVal a As String)
+        Dim estructuraDT As DataTable
+        Dim filEst As DataRow
+        Dim nuevosCampos As String = String.Empty
+        Try
+            Dim resultDT As DataTable
+            resultDT = SqlHelper.ExecuteDatatable("SELECT CVE_PLA, TIPO_BLOQ FROM [PLANTILLA] (NOLOCK) WHERE ESTADO = 'ACTIVO' AND DESC_DOC = '" & a.Trim().Replace("'", "''") & "'", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+            If Not resultDT Is Nothing AndAlso resultDT.Rows.Count > 0 Then
+                Dim codeDoc = resultDT.Rows(0)("CVE_PLA").ToString().Trim()
+                Dim blockType = resultDT.Rows(0)("TIPO_BLOQ").ToString().Trim()
+                ' Both keys are needed because each one is placed directly into a WHERE clause and
+                ' an INSERT below.
+                If codeDoc.Trim() <> String.Empty AndAlso blockType.Trim() <> String.Empty Then
+                    'Actualizmos la tabla consolidada
+                    estructuraDT = getEstructura(a, "BOOK_DOC")
+                    If Not estructuraDT Is Nothing AndAlso estructuraDT.Rows.Count > 0 Then
+                        Dim internalBookBloquesDT As DataTable = SqlHelper.ExecuteDatatable("SELECT NOMBRE_CAMPO, NOMBRE_CLAVE FROM INTERNAL_BOOK_BLOQUE(NOLOCK) WHERE ESTADO = 'ACTIVO' AND COD_BLOQ = " & codeDoc & " ORDER BY 1 ASC", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                        ' Here a failed lookup ends the whole method, so the detail step is
+                        ' skipped as well. On the detail side, a failed lookup skips only that
+                        ' step.
+                        If internalBookBloquesDT Is Nothing Then Exit Sub
+                        For Each filEst In estructuraDT.Rows
+                            If filEst("NOMBRE_CAMPO").ToString().Trim() = String.Empty Then Continue For
+                            ' A field counts as existing when any active row for this key has the
+                            ' same name.
+                            If filEst("TIPO_VARIABLE").ToString().Trim() <> String.Empty AndAlso internalBookBloquesDT.Select("NOMBRE_CAMPO = '" & filEst("NOMBRE_CAMPO").ToString().Trim() & "'", String.Empty, DataViewRowState.CurrentRows).Length = 0 Then
+                                nuevosCampos &= IIf(nuevosCampos.Trim() = String.Empty, filEst("NOMBRE_CAMPO").ToString().Trim() & "," & filEst("TIPO_VARIABLE").ToString().Trim() & "," & filEst("VALOR_CAMPO").ToString().Trim(), "," & filEst("NOMBRE_CAMPO").ToString().Trim() & "," & filEst("TIPO_VARIABLE").ToString().Trim() & "," & filEst("VALOR_CAMPO").ToString().Trim())
+                            End If
+                        Next
+                        If nuevosCampos.Trim <> String.Empty Then
+                            SqlHelper.ExecuteNonQuery("INSERT INTO INTERNAL_BOOK_BLOQUE (COD_BLOQ, NOMBRE_CAMPO, NOMBRE_CLAVE, TIPO_DATO) VALUES (" & codeDoc & ", '" & nuevosCampos & "')", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                        End If
+                    End If
+                    ' Clears the list so the detail insert does not repeat the consolidated
+                    ' fields.
+                    nuevosCampos = String.Empty
+                    'Actualizamos la tabla detalle
+                    estructuraDT = getEstructura(a, "BOOK_DET")
+                    If Not estructuraDT Is Nothing AndAlso estructuraDT.Rows.Count > 0 Then
+                        Dim internalBookDetallesDT As DataTable = SqlHelper.ExecuteDatatable("SELECT NOMBRE_CAMPO, NOMBRE_CLAVE FROM INTERNAL_BOOK_BLOQUE(NOLOCK) WHERE ESTADO = 'ACTIVO' AND COD_BLOQ = " & blockType & " ORDER BY 1 ASC", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                        If Not internalBookDetallesDT Is Nothing Then
+                            For Each filEst In estructuraDT.Rows
+                                If filEst("NOMBRE_CAMPO").ToString().Trim() <> String.Empty AndAlso filEst("TIPO_VARIABLE").ToString().Trim() <> String.Empty AndAlso internalBookDetallesDT.Select("NOMBRE_CAMPO = '" & filEst("NOMBRE_CAMPO").ToString().Trim() & "'", String.Empty, DataViewRowState.CurrentRows).Length = 0 Then
+                                    nuevosCampos &= IIf(nuevosCampos.Trim = String.Empty, filEst("NOMBRE_CAMPO").ToString().Trim() & "," & filEst("TIPO_VARIABLE").ToString().Trim() & "," & filEst("VALOR_CAMPO").ToString().Trim(), "," & filEst("NOMBRE_CAMPO").ToString().Trim() & "," & filEst("TIPO_VARIABLE").ToString().Trim() & "," & filEst("VALOR_CAMPO").ToString().Trim())
+                                End If
+                            Next
+                            If nuevosCampos.Trim <> String.Empty Then
+                                SqlHelper.ExecuteNonQuery("INSERT INTO INTERNAL_BOOK_BLOQUE (COD_BLOQ, NOMBRE_CAMPO, NOMBRE_CLAVE, TIPO_DATO) VALUES (" & blockType & ", '" & nuevosCampos & "')", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                            End If
+                        End If
+                    End If
+                Else
+                    MessageBox.Show("No se encontró el bloque " & a & ". No se crearán los nuevos campos.")
+                End If
+            Else
+                MessageBox.Show("No se encontró información relacionada al bloque " & a & ". No se crearán los nuevos campos.")
+            End If
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,104 @@
+Imports System
+Imports LORVAVEX.MINETRA.SysDefs.DataTypes
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+
+
+Namespace eBook.EntityObjects.DefaultBooks
+    ''' <summary>
+    ''' Most string properties start as String.Empty. DirectoryCode, Empresa and Notas start as
+    ''' Nothing, so check them for Nothing before use.
+    ''' </summary>
+    Public Class CLS_ContactUserInfo
+        Public Sub New()
+        End Sub
+
+        Public Property Id As Integer
+
+        Public Property ClientId As Integer
+
+        Public Property IsActive As Boolean
+
+        Public Property IsWhoDecides As Boolean
+
+        Public Property City As String = String.Empty
+
+        Public Property District As String = String.Empty
+
+        Public Property Email As String = String.Empty
+
+        ''' <summary>
+        ''' Extension is numeric and defaults to 0, while FaxExtension is text. An unset extension
+        ''' and an extension of 0 cannot be told apart.
+        ''' </summary>
+        Public Property Extension As Integer
+
+        Public Property Fax As String = String.Empty
+
+        Public Property FaxExtension As String = String.Empty
+
+        Public Property Name As String = String.Empty
+
+        Public Property Password As String = String.Empty
+
+        Public Property Position As String = String.Empty
+
+        Public Property PostCode As String = String.Empty
+
+        Public Property StateId As Integer
+
+        Public Property Street As String = String.Empty
+
+        Public Property Telephone As String = String.Empty
+
+        Public Property Telephone2 As String = String.Empty
+
+        Public Property UserName As String = String.Empty
+
+        ''' <summary>
+        '''   clavedirectorio
+        ''' </summary>
+        Public Property DirectoryCode As String
+
+        Public Property Empresa As String
+
+        Public Property Notas As String
+
+        Public Property AdminUser As Integer
+
+        Public Property ClaveCliente As String = String.Empty
+        Public Property EnvioAutomatico As Boolean = False
+
+        ''' <summary>
+        ''' Database column name for each property. Id maps to "num_doc" rather than "Id", while the
+        ''' other names match their properties.
+        ''' </summary>
+        Public Class FieldName
+            Public Const Id As String = "num_doc"
+            Public Const ClientId As String = "ClientId"
+            Public Const IsActive As String = "IsActive"
+            Public Const IsWhoDecides As String = "IsWhoDecides"
+            Public Const City As String = "City"
+            Public Const District As String = "District"
+            Public Const Email As String = "Email"
+            Public Const Extension As String = "Extension"
+            Public Const Fax As String = "Fax"
+            Public Const FaxExtension As String = "FaxExtension"
+            Public Const Name As String = "Name"
+            Public Const Password As String = "Password"
+            Public Const Position As String = "Position"
+            Public Const PostCode As String = "PostCode"
+            Public Const StateId As String = "StateId"
+            Public Const Street As String = "Street"
+            Public Const Telephone As String = "Telephone"
+            Public Const Telephone2 As String = "Telephone2"
+            Public Const UserName As String = "UserName"
+
+            Public Const DirectoryCode As String = "DirectoryCode"
+            Public Const Empresa As String = "Empresa"
+            Public Const Notas As String = "Notas"
+            Public Const AdminUser As String = "AdminUser"
+            Public Const ClaveCliente As String = "ClaveCliente"
+            Public Const EnvioAutomatico As String = "EnvioAutomatico"
+        End Class
+    End Class
+End Namespace

@@ -1,0 +1,29 @@
+Namespace eBook.EntityObjects.InternalBooks
+''' <summary>
+''' Document numbering series. DatabaseFieldNames gives the stored columns, with Id kept in Num_Doc.
+''' </summary>
+Public Class CLS_MatriculaInfo
+
+    Public Property NextFol As Integer
+
+    Public Property Descripcion As String
+
+    Public Property Serie As String
+
+    Public Property Id As Integer
+
+    Public Class DatabaseFieldNames
+
+        Public Const Id As String = "Num_Doc"
+
+        Public Const Serie As String = "Serie"
+
+        Public Const Descripcion As String = "Descripcion"
+
+        Public Const NextFol As String = "NextFol"
+
+    End Class
+
+
+End Class
+End Namespace

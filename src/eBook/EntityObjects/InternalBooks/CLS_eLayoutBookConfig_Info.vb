@@ -1,0 +1,21 @@
+Namespace eBook.EntityObjects.InternalBooks
+Public Class CLS_eLayoutBookConfig_Info
+    Public Property Id As Integer
+    Public Property eLayoutConfigId As Integer
+    Public Property BookId As Integer
+    Public Property BookName As String
+
+    Public Class FieldNames
+
+        ''' <summary>
+        ''' Id uses NUM_DOC. BookName is stored next to BookId in the same row.
+        ''' </summary>
+        Public Const Id As String = "NUM_DOC"
+        Public Const eLayoutConfigId As String = "eLayoutConfigId"
+        Public Const BookId As String = "BookId"
+        Public Const BookName As String = "BookName"
+
+    End Class
+
+End Class
+End Namespace
