@@ -1,0 +1,82 @@
+Imports LORVAVEX.MINETRA.CoreFoundation
+Imports LORVAVEX.MINETRA.CoreFoundation.CRM.EntityObjects
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
+
+Public Class EntityObjectsTests
+    <Fact>
+    Public Sub HotelCompanySettersNormaliseCutAndReject()
+        Dim c As New CLS_HotelCompanyInfo
+        c.CveCia = "ab  "
+        Assert.Equal("AB", c.CveCia)
+        Assert.Throws(Of Exception)(Sub() c.CveCia = " abcd")
+        Assert.Throws(Of Exception)(Sub() c.CveCia = "")
+        c.NomCia = " hotel "
+        Assert.Equal("HOTEL", c.NomCia)
+        Assert.Throws(Of Exception)(Sub() c.NomCia = New String("x"c, 101))
+        c.Email = " a@b.com "
+        Assert.Equal("A@B.COM", c.Email)
+        c.Email = ""
+        Assert.Equal("A@B.COM", c.Email)
+        c.CodPos = "1234567890123"
+        Assert.Equal("1234567890", c.CodPos)
+    End Sub
+
+    <Fact>
+    Public Sub TemplateFieldNormalisesTypeStoresShortAndComparesNames()
+        Dim f As New CLS_TemplateFieldInfo With {.FieldType = " text ", .FieldName = "Amount"}
+        Assert.Equal("TEXT", f.FieldType)
+        Assert.Equal(50, f.Length)
+        Assert.Throws(Of OverflowException)(Sub() f.Width = 40000)
+        Assert.True(f.Equals(New CLS_TemplateFieldInfo With {.FieldName = "AMOUNT"}))
+        Assert.False(f.Equals(New CLS_TemplateFieldInfo With {.FieldName = "Other"}))
+        Assert.False(f.Equals(CType(Nothing, CLS_TemplateFieldInfo)))
+    End Sub
+
+    <Fact>
+    Public Sub CompaniaRfcDropsDashesAndSpaces()
+        Dim c As New CLS_CompaniaInfo With {.Rfc = " AB" & ChrW(&H2013) & "12-3 "}
+        Assert.Equal("AB123", c.Rfc)
+    End Sub
+
+    <Fact>
+    Public Sub EmployeeStartDateRoundTripsAndThrowsWhileUnset()
+        Dim e As New CLS_EmployeeInfo
+        Assert.Throws(Of InvalidCastException)(Function() e.FechaInicioRelLaboral)
+        e.FechaInicioRelLaboral = #3/4/2020#
+        Assert.Equal(#3/4/2020#, e.FechaInicioRelLaboral)
+    End Sub
+
+    <Fact>
+    Public Sub ToStringShowsTheName()
+        Assert.Equal("Norte", New CLS_ClientSubsetInfo With {.Nombre = "Norte"}.ToString())
+        Assert.Equal("Agenda", New CLS_ScheduleConfigInfo With {.Name = "Agenda"}.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub BookTreeStructDefaultsAndFieldListIsCreatedOnce()
+        Dim c As New CLS_BookTreeStructCfgInfo
+        Assert.True(c.AllowAddNew)
+        Assert.Equal("IdCuentaMayor", c.ParentFieldName)
+        Assert.Equal(10, c.AccountCaracterNumber)
+        c.FieldCfg.Add(New CLS_BookTreeStructFieldInfo)
+        Assert.Single(c.FieldCfg)
+    End Sub
+
+    <Fact>
+    Public Sub NewConfigAndAppointmentTakeTheirDefaults()
+        Dim g As New eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo
+        Assert.Equal(30, g.OldDaysAllowedForImport)
+        Assert.Equal(IO.Path.Combine(Environment.CurrentDirectory, LORVAVEX.COMUN.k_NombreImportedDirectory), g.ImportedDirectory)
+        Assert.Equal(LORVAVEX.COMUN.k_SeriePagDefault, g.SeriePAGDefault)
+        Assert.NotEqual("808567", g.Konesh_cuenta)
+        Assert.True(g.AppendTaxAlways)
+        LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login = "jperez"
+        Dim a As New CLS_ScheduleAppointmentInfo
+        Assert.Equal("jperez", a.AssignedUser)
+        Assert.Equal("jperez", a.Supervisor)
+        Assert.Equal("Normal", a.HighPriority)
+        Assert.Equal(Today, a.StartDate)
+    End Sub
+End Class
