@@ -811,7 +811,7 @@ Public Class CLS_ControlBase
 
                 If cmdText.Trim <> String.Empty Then
 
-                    ascii = ProcLORVAVEX.DataAccess.SqlHelper.ExecuteScalar(cmdText, ProcLORVAVEX.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                    ascii = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteScalar(cmdText, LORVAVEX.PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
 
                     If ascii IsNot Nothing AndAlso Not IsDBNull(ascii) Then
                         sResp = CInt(ascii)
@@ -1009,7 +1009,7 @@ Public Class CLS_ControlBase
 
 
             If cmdText.Trim <> String.Empty Then
-                sResp = CInt(ProcLORVAVEX.DataAccess.SqlHelper.ExecuteScalar(cmdText, ProcLORVAVEX.[GLOBAL].CONFIG.CONN_STRING_BOOK))
+                sResp = CInt(LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteScalar(cmdText, LORVAVEX.PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK))
             End If
 
             Return sResp

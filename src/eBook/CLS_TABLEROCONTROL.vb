@@ -1,5 +1,6 @@
 Imports System.IO
 Imports LORVAVEX.PROCNASA
+Imports Data = System.Data
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.PROCNASA.BusinessLayer
 

@@ -676,7 +676,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                             row = dt.Rows(i)
 
-                            Dim Ctrl As New CTRL_SELFILTRO(controls.mainPnl, row.Item("rtfd_name").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_operator").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, String.Empty, row.Item("rtfd_field").ToString.Trim, controls.StaBar)
+                            Dim Ctrl As New CTRL_SELFILTRO(controls.pnlPanel, row.Item("rtfd_name").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_operator").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, String.Empty, row.Item("rtfd_field").ToString.Trim, controls.StaBar)
                             Ctrl.addControl()
 
                             h = Ctrl.Height
@@ -692,7 +692,7 @@ Public Class CLS_TEMPLATEFILTERS
                     Else
                         If Not IsDBNull(dtEnc.Rows(0).Item("rtf_modified_query")) AndAlso dtEnc.Rows(0).Item("rtf_modified_query") Then
                             sFilters = dtEnc.Rows(0).Item("rtf_filter").ToString.Trim
-                            For Each ctrolBuild As CTRL_SELFILTRO In controls.mainPnl.Controls
+                            For Each ctrolBuild As CTRL_SELFILTRO In controls.pnlPanel.Controls
                                 ctrlFType = ctrolBuild.tipoCampo.Trim.ToUpper
                                 If ctrlFType = cte_enumTipoDato.texto _
                                     OrElse ctrlFType = cte_enumTipoDato.numeros Then
@@ -722,7 +722,7 @@ Public Class CLS_TEMPLATEFILTERS
                                         CTRLPrg1 = Nothing
                                     End If
 
-                                    For Each Ctrol As CTRL_SELFILTRO In controls.mainPnl.Controls
+                                    For Each Ctrol As CTRL_SELFILTRO In controls.pnlPanel.Controls
                                         If Ctrol.nomFiltro.Trim.ToUpper = r.Item("rtfd_name").ToString.Trim.ToUpper Then
                                             CTRLPrg1 = Ctrol
                                             Exit For
@@ -836,7 +836,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                             row = dt.Rows(i)
 
-                            Dim Ctrl As New CTRL_SELFILTRO(controls.mainPnl, row.Item("rtfd_name").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_operator").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, String.Empty, row.Item("rtfd_field").ToString.Trim, controls.StaBar)
+                            Dim Ctrl As New CTRL_SELFILTRO(controls.pnlPanel, row.Item("rtfd_name").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_operator").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, String.Empty, row.Item("rtfd_field").ToString.Trim, controls.StaBar)
                             Ctrl.addControl()
 
                             h = Ctrl.Height
@@ -852,7 +852,7 @@ Public Class CLS_TEMPLATEFILTERS
                     Else
                         If Not IsDBNull(dtEnc.Rows(0).Item("rtf_modified_query")) AndAlso dtEnc.Rows(0).Item("rtf_modified_query") Then
                             sFilters = dtEnc.Rows(0).Item("rtf_filter").ToString.Trim
-                            For Each ctrolBuild As CTRL_SELFILTRO In controls.mainPnl.Controls
+                            For Each ctrolBuild As CTRL_SELFILTRO In controls.pnlPanel.Controls
                                 ctrlFType = ctrolBuild.tipoCampo.Trim.ToUpper
                                 If ctrlFType = cte_enumTipoDato.texto _
                                     OrElse ctrlFType = cte_enumTipoDato.numeros Then
@@ -884,7 +884,7 @@ Public Class CLS_TEMPLATEFILTERS
                                         CTRLPrg1.Dispose()
                                         CTRLPrg1 = Nothing
                                     End If
-                                    For Each Ctrol As CTRL_SELFILTRO In controls.mainPnl.Controls
+                                    For Each Ctrol As CTRL_SELFILTRO In controls.pnlPanel.Controls
                                         If Ctrol.nomFiltro.Trim.ToUpper = r.Item("rtfd_name").ToString.Trim.ToUpper Then
                                             CTRLPrg1 = Ctrol
                                             Exit For
