@@ -39,7 +39,7 @@ Public Class CLS_SESS_VARS
             Return
         End If
         If IsNumeric(Me.SESSIONID) = True Then
-            Dim sqlstring As String = "update [user_sessions] ['y_" & Me.SESSIONID & "'] set Closed=1" & _
+            Dim sqlstring As String = "update [user_sessions] set Closed=1" & _
                 " where ID='" & Me.SESSIONID & "'"
             Try
                 SqlHelper.ExecuteNonQuery(sqlstring, ConnectionString)
@@ -81,7 +81,7 @@ Public Class CLS_SESS_VARS
         End If
         Try
             SqlHelper.ExecuteNonQuery(sqlstring, ConnectionString)
-
+            Return True
         Catch ex As Exception
             MessageBox.Show("Error al almacenar una Session " & ex.Message)
         End Try
@@ -116,7 +116,7 @@ Public Class CLS_SESS_WS
     Public Sub loadSessionWSConfig()
         Dim resultado As DataTable
         Dim sqlstring As String
-        sqlstring = "select * from [user_session_ws_config] where ws_report_id=" & Me.WSReport_Id & " and user='" & [GLOBAL].gUsuario.Iniciales & "'"
+        sqlstring = "select * from [user_session_ws_config] where ws_report_id=" & Me.WSReport_Id & " and [user]='" & [GLOBAL].gUsuario.Iniciales & "'"
         Try
             resultado = SqlHelper.ExecuteDatatable(sqlstring, [GLOBAL].CONFIG.CONN_STRING_BOOK)
             If resultado Is Nothing Then
@@ -220,8 +220,8 @@ Public Class CLS_SESS_WS
                      "info_1='" & ModFunciones.sqlEscape(Me.AditionalInfo1) & "'," & _
                      "info_2='" & ModFunciones.sqlEscape(Me.AditionalInfo2) & "'," & _
                      "info_3='" & ModFunciones.sqlEscape(Me.AditionalInfo3) & "'" & _
-                     " where ws_report_id=" & Me.WSReport_Id & " and user='" & [GLOBAL].gUsuario.Iniciales & "'" & _
-                     " SELECT @@Identity", [GLOBAL].CONFIG.CONN_STRING_BOOK)
+                     " where ws_report_id=" & Me.WSReport_Id & " and [user]='" & [GLOBAL].gUsuario.Iniciales & "'" & _
+                     " SELECT " & Me.Id, [GLOBAL].CONFIG.CONN_STRING_BOOK)
                 Return (id)
             End If
         Catch ex As Exception
@@ -232,7 +232,7 @@ Public Class CLS_SESS_WS
         Dim result As CLS_SESS_WS = Nothing
         Try
             Dim _exists As Integer = SqlHelper.ExecuteScalar("select count(*) from [user_session_ws_config]" & _
-                   " where ws_report_id=" & WSReportId & " and user='" & [GLOBAL].gUsuario.Iniciales & "'", [GLOBAL].CONFIG.CONN_STRING_BOOK)
+                   " where ws_report_id=" & WSReportId & " and [user]='" & [GLOBAL].gUsuario.Iniciales & "'", [GLOBAL].CONFIG.CONN_STRING_BOOK)
             If _exists > 0 Then
                 result = New CLS_SESS_WS(WSReportId)
             End If
