@@ -506,7 +506,7 @@ Public Class CLS_TableStruct
                 chargeTELemenProp = mNewTable
             End With
         Catch ex As Exception
-            MessageBox.Show("chargeTProperty: " & ex.Message)
+            MessageBox.Show("chargeTELemenProp: " & ex.Message)
         End Try
     End Function
 

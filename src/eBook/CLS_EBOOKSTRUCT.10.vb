@@ -159,58 +159,58 @@ Partial Public Class CLS_EBOOKSTRUCT
         getTableStruct = Nothing
         Try
             Dim dsEBOOK As New DataSet(cstEBOOK)
-            Dim tbEBOOK As DataTable = obj.tableEBOOK
+            Dim tbEBOOK As DataTable = obj.PHSCHEMA_TABLEEBOOK
             ' Tables are added in this order, so their index in dsEBOOK.Tables follows it, and
             ' code that reads tables by position depends on it. Each table needs a distinct
             ' TableName, because adding a second table with the same name throws
             ' DuplicateNameException.
             dsEBOOK.Tables.Add(tbEBOOK)
-            Dim tbEBOOKTAUTH As DataTable = obj.tableEBOOKTauth
+            Dim tbEBOOKTAUTH As DataTable = obj.TABLA_TBL_USERS_EBOOKS
             dsEBOOK.Tables.Add(tbEBOOKTAUTH)
 
-            Dim tbLINK As DataTable = obj.TablaStructImages
+            Dim tbLINK As DataTable = obj.m_GetDatabaseSchema_EBOOK_MULTIMEDIAS
             dsEBOOK.Tables.Add(tbLINK)
 
-            Dim tbGROUPS As DataTable = obj.tablaStructGroups
+            Dim tbGROUPS As DataTable = obj.TABLA_TBL_GROUPS_OF_USERS
             dsEBOOK.Tables.Add(tbGROUPS)
 
             ' tbEBOOK is only a holder from here on. The DataSet keeps a reference to each table
             ' already added, so reassigning the variable does not remove anything.
-            tbEBOOK = obj.tablaStructEditorial : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.GetPartsSchemaTable : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructSerie : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.DefinePDFTableSchema : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructTipolibro : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.DefineAudioTableSchema : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructISBN : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.DefineVideoTableSchema : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructCdu : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructTdewey : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.eBooksSchema : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.detGenDocStruct : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructClib : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructLema : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.detGenChapterStruct : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.detGenDocTableStruct : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructCie : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructAst : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.m_GetDatabaseSchema_EBOOK_MODEL : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.m_GetDatabaseSchema_EBOOK_OBJECTS : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructacm : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructpaginacion : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.PHSCHEMA_TABLEEBADMINI : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.PHSCHEMA_TABLEEBADQUIRIDO : dsEBOOK.Tables.Add(tbEBOOK)
 
 
-            tbEBOOK = obj.tablaStructTags : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructkeywords : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.TABLA_TBL_CHAPTER_REVISIONS : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.TABLA_TBL_EBOOKS_CHAPTERS : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructdescription : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.MISC_SCHEMA : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructrelationid : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructCobertura : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructEbook : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructIdioma : dsEBOOK.Tables.Add(tbEBOOK)
-            tbEBOOK = obj.tablaStructNotes : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.SESSION_SCHEMA : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.ROUTES_SCHEMA : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.GetEBookSchemaTable : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.GetDatabaseSchema : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.USERS_SCHEMA : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tablaStructtipica : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.USERLOG_SCHEMA : dsEBOOK.Tables.Add(tbEBOOK)
 
-            tbEBOOK = obj.tableEBOOKAnexos : dsEBOOK.Tables.Add(tbEBOOK)
+            tbEBOOK = obj.GetAttachSchemaTable : dsEBOOK.Tables.Add(tbEBOOK)
 
             ' If tableEBOOKComplemento fails, it has already shown its own message and returned
             ' Nothing. Tables.Add then throws on the null table, so the catch below shows a second

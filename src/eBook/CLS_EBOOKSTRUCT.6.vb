@@ -204,7 +204,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             oDatabaseSchemaRow = CType(oDataTable.NewRow, DatabaseSchemaRow) : With oDatabaseSchemaRow
                 .FieldName = "CreationDate"
                 .SQLTypeName = "datetime"
-                .DefaultValue = "getdate"
+                .DefaultValue = "getdate()"
                 .AllowNull = True
                 .IsIdentity = False
                 ' This query has no WHERE clause, so each run stamps every existing row with the
@@ -283,7 +283,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             oDatabaseSchemaRow = CType(oDataTable.NewRow, DatabaseSchemaRow) : With oDatabaseSchemaRow
                 .FieldName = "UNKNOWN_FIELD_1"
                 .SQLTypeName = "datetime"
-                .DefaultValue = "getdate"
+                .DefaultValue = "getdate()"
                 .AllowNull = True
                 .IsIdentity = False
                 .InitializeQuery = "UNKNOWN_QUERY_1"

@@ -206,7 +206,7 @@ Namespace eBook
                     .TableName = "TBL_USERS_EBOOKS"
                     Dim NewRow As DatabaseSchemaRow = .NewRow
                     With NewRow
-                        .FieldName = "CHAPTER_REVISION_ID"
+                        .FieldName = "USERS_EBOOKS_ID"
                         .SQLTypeName = "NUMBER"
                         .DefaultValue = String.Empty
                         .AllowNull = False
@@ -285,7 +285,7 @@ Namespace eBook
                     TABLA_TBL_USERS_EBOOKS = CType(lObjTable, DatabaseSchemaDataTable)
                 End With
             Catch ex As Exception
-                MessageBox.Show("Ocurrió un error al crear la tabla TBL_CHAPTER_REVISIONS ===> " & ex.Message)
+                MessageBox.Show("Ocurrió un error al crear la tabla TBL_USERS_EBOOKS ===> " & ex.Message)
             End Try
         End Function
 
@@ -385,7 +385,7 @@ Namespace eBook
                     TABLA_TBL_EBOOKS_CHAPTERS = CType(lObjTable, DatabaseSchemaDataTable)
                 End With
             Catch ex As Exception
-                MessageBox.Show("Ocurrió un error al crear la tabla TBL_CHAPTER_REVISIONS ===> " & ex.Message)
+                MessageBox.Show("Ocurrió un error al crear la tabla TBL_EBOOKS_CHAPTERS ===> " & ex.Message)
             End Try
         End Function
 

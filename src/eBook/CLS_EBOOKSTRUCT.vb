@@ -131,7 +131,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             newRow.InitializeQuery = String.Empty
             dataTable.Rows.Add(newRow)
             newRow = CType(dataTable.NewRow(), LORVAVEX.PROCNASA.Data.GeneralTables.DatabaseSchemaRow)
-            newRow.FieldName = "ebk.BOOK_ID"
+            newRow.FieldName = "BOOK_ID"
             newRow.SQLTypeName = "varchar(100)"
             newRow.DefaultValue = String.Empty
             newRow.AllowNull = True
@@ -144,7 +144,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             newRow.DefaultValue = String.Empty
             newRow.AllowNull = True
             newRow.IsIdentity = False
-            newRow.InitializeQuery = "SELECT max(b.ORD)+1 ORD FROM (SELECT max(ISNULL(EBOOK_ORDER,0)) ORD FROM eBOOK a WHERE a.BOOK_ID = @BOOK_ID"
+            newRow.InitializeQuery = "SELECT max(b.ORD)+1 ORD FROM (SELECT max(ISNULL(EBOOK_ORDER,0)) ORD FROM eBOOK a WHERE a.BOOK_ID = @BOOK_ID) b"
             dataTable.Rows.Add(newRow)
             newRow = CType(dataTable.NewRow(), LORVAVEX.PROCNASA.Data.GeneralTables.DatabaseSchemaRow)
             newRow.FieldName = "PART_ID"
@@ -422,7 +422,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             result = CType(databaseSchemaDataTable, LORVAVEX.PROCNASA.Data.GeneralTables.DatabaseSchemaDataTable)
             Return result
         Catch ex As System.Exception
-            MessageBox.Show("eBookDataTable" & ex.Message)
+            MessageBox.Show("eBookDataTable " & ex.Message)
 
         End Try
         ' Reached only after an exception. The value is still Nothing.
@@ -503,14 +503,6 @@ Partial Public Class CLS_EBOOKSTRUCT
             ' Keyed by PART_ID alone. A part with no description row yields no value from this
             ' query.
             newRow.InitializeQuery = "SELECT PART_DESCRIPTION FROM eBOOK_PART WHERE PART_ID = @PART_ID"
-            dataTable.Rows.Add(newRow)
-            newRow = CType(dataTable.NewRow(), LORVAVEX.PROCNASA.Data.GeneralTables.DatabaseSchemaRow)
-            newRow.FieldName = "EBOOK_ID"
-            newRow.SQLTypeName = "varchar(30)"
-            newRow.DefaultValue = "[NONE]"
-            newRow.AllowNull = True
-            newRow.IsIdentity = False
-            newRow.InitializeQuery = "SELECT EBOOK_ID FROM eBOOK_PART WHERE PART_ID = @PART_ID"
             dataTable.Rows.Add(newRow)
             newRow = CType(dataTable.NewRow(), LORVAVEX.PROCNASA.Data.GeneralTables.DatabaseSchemaRow)
             newRow.FieldName = "PAGE_NUMBER"
