@@ -307,7 +307,7 @@ Public Class CLS_CONFIGIMPORTEXCEL
     Public Shared Function getRecordByKey(ByVal helpId As Integer, ByVal key As String) As DataTable
         Dim result As DataTable
         Try
-            Dim objTableEst As New CLS_TAB_EST(helpId)
+            Dim objTableEst As New CloushCA.CLS_TAB_EST(helpId)
             If Not objTableEst.DESCRIP.Trim.Length > 0 Then Return Nothing
             Dim strTabnom As String = objTableEst.TABNOM
             Dim strKey As String = objTableEst.CAMPO1

@@ -550,13 +550,13 @@ Namespace eBook
                             ' return value.
                             query &= "; SELECT SCOPE_IDENTITY()"
 
-                        ' Only CHECK writes PASSWORD, TABLAPASSWORD and WEBSERVICE. It writes no
+                        ' Only CHECK writes PASSWORD, TABLAPASSWORD and WS. It writes no
                         ' TIPO, LONGITUD, ANCHO, MULTIPLE or HOURTYPE, so those columns keep
                         ' whatever the table gives them.
                         Case "CHECK"
 
                             query = "INSERT INTO TPLANTILLACAMPOS (ID,DESCRIPCION,CONFIGURACION,OBLIGATORIO,TABINDEX,NOMBRECOLUMNA,CAMPO_PADRE,CAMPO_FILTRO, " &
-                                "ID_PLANTILLA,NOMBRE_CAMPO_BNG,ES_CAMPO_LLAVE_BNG,TABLA_BNG,PASSWORD,OCULTO,ACTUALIZA_CHEK,TABLAPASSWORD,WEBSERVICE,DUPLICADO, " &
+                                "ID_PLANTILLA,NOMBRE_CAMPO_BNG,ES_CAMPO_LLAVE_BNG,TABLA_BNG,PASSWORD,OCULTO,ACTUALIZA_CHEK,TABLAPASSWORD,WS,DUPLICADO, " &
                                 "SOLO_LECTURA,RELACIONAL,NOMBRE,DOCUMENTACION,VALIDACION_ESPECIAL,FUNCION_ESPECIAL,FUNCION_AUTOMATICA,DEFVALUE, " &
                                 "ENVIRONMENTVARIABLE,DISPLAYFORMAT,FUNCTIONINPARAMETERS,FUNCTIONOUTPARAMETERS) VALUES (" &
                                 _ID_Plantilla & ",'" & sqlEscape(_Descripcion) & "'," & _Configuracion & ",'" & sqlEscape(Obligatorio) & "'," & TabIndex & ",'" &

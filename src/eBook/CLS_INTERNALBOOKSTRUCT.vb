@@ -6,6 +6,12 @@ Imports System.Windows.Forms
 Namespace eBook
 Partial Public Class CLS_INTERNALBOOKSTRUCT
     ''' <summary>
+    ''' The id of the internal book of the saved template filters (CLS_TEMPLATEFILTERS.bookName_), read
+    ''' as getInternalBookId reads it; run whole or as a sub-query.
+    ''' </summary>
+    Public Const req_internalBookId As String = "SELECT CVE_DOC FROM DOCUMENTO WHERE ESTADO = 'ACTIVO' AND DESC_DOC = '" & CLS_TEMPLATEFILTERS.bookName_ & "'"
+
+    ''' <summary>
     ''' Counts character fields so each one gets its own letter. Chr(65 + 0) is "A" and Chr(65 + 7)
     ''' is "H".
     ''' </summary>
@@ -92,6 +98,35 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
     Private Sub updateInternalBook(ByVal a As String, ByVal b As Integer, ByVal c As Integer)
         insertFromConsecutivos(a, b, c)
         getNuevosCampos(a, b, c)
+    End Sub
+
+    ''' <summary>
+    ''' Registers in INTERNAL_BOOK_BLOQUE the fields of book a that are not registered yet: the BOOK_DOC
+    ''' fields under the template id b, the BOOK_DET fields under the block id c.
+    ''' </summary>
+    Private Sub getNuevosCampos(ByVal a As String, ByVal b As Integer, ByVal c As Integer)
+        Dim esquemas() As String = {"BOOK_DOC", "BOOK_DET"}
+        Dim claves() As Integer = {b, c}
+        Try
+            Using cn As New SqlClient.SqlConnection(PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                cn.Open()
+                For i As Integer = 0 To 1
+                    For Each filEst As DataRow In getEstructura(a, esquemas(i)).Rows
+                        If filEst("NOMBRE_CAMPO").ToString().Trim() = String.Empty OrElse filEst("TIPO_VARIABLE").ToString().Trim() = String.Empty Then Continue For
+                        Using cmd As New SqlClient.SqlCommand("IF NOT EXISTS (SELECT NOMBRE_CAMPO FROM INTERNAL_BOOK_BLOQUE WHERE ESTADO = 'ACTIVO' AND COD_BLOQ = @cod AND NOMBRE_CAMPO = @campo) " &
+                                                              "INSERT INTO INTERNAL_BOOK_BLOQUE (COD_BLOQ, NOMBRE_CAMPO, NOMBRE_CLAVE, TIPO_DATO, ESTADO) VALUES (@cod, @campo, @clave, @tipo, 'ACTIVO')", cn)
+                            cmd.Parameters.AddWithValue("@cod", claves(i))
+                            cmd.Parameters.AddWithValue("@campo", filEst("NOMBRE_CAMPO").ToString().Trim())
+                            cmd.Parameters.AddWithValue("@clave", filEst("VALOR_CAMPO").ToString().Trim())
+                            cmd.Parameters.AddWithValue("@tipo", filEst("TIPO_VARIABLE").ToString().Trim())
+                            cmd.ExecuteNonQuery()
+                        End Using
+                    Next
+                Next
+            End Using
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
     End Sub
 
     ''' <summary>

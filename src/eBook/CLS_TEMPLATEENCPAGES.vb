@@ -10,6 +10,14 @@ Namespace eBook
         ''' below.
         ''' </summary>
         Public Const bookName_ As String = "TemplatePages_Sist"
+        ' The tab columns that insert and update write through CLS_TEMPLATEENCCONTROL; the key is ID.
+        Private Const PAGEID_field As String = "ID"
+        Private Const TEMPLATEID_field As String = CLS_TEMPLATEENCCONTROL.fieldname4_Id
+        Private Const LNGNAME_field As String = CLS_TEMPLATEENCCONTROL.fieldname2_Name
+        Private Const DESCRIPTION_field As String = CLS_TEMPLATEENCCONTROL.fieldname1_Description
+        Private Const PAGEORDER_field As String = CLS_TEMPLATEENCCONTROL.fieldname5_Order
+        Private Const getEncName_sql As String = CLS_INTERNALBOOK.checkBookSql
+        Private Const getDetName_sql As String = CLS_INTERNALBOOK.checkBookSql
 #Region "class variables definitions"
         '''<summary>
         '''Indicates the control's id assigned in database.

@@ -511,7 +511,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                         If encTableName.Trim <> String.Empty AndAlso detTableName.Trim <> String.Empty Then
 
-                            q = "update " & encTableName & " set rtf_user = '" & Funciones.sqlEscape(userLogin) & "', rtf_deleted = 1, rtf_dateupd = getdate() where rtf_id =  " & num_doc & "; update " & detTableName & " set rtfd_deleted = 1 , rtf_dateupd = getdate() where  rtfd_rtf_id  =  " & num_doc & "; "
+                            q = "update " & encTableName & " set rtf_user = '" & Funciones.sqlEscape(userLogin) & "', rtf_deleted = 1, rtf_dateupd = getdate() where rtf_id =  " & num_doc & "; update " & detTableName & " set rtfd_deleted = 1 , rtf_dateupd = getdate() where  rtf_id  =  " & num_doc & "; "
 
                             q = "begin transaction; " & q & " end; "
 
