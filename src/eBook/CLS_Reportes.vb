@@ -309,7 +309,7 @@ Namespace eBook
                 End If
 
                 SqlHelper.ExecuteNonQuery(My.Resources.EXEC_SHEL & Now() & ";" + My.Resources.UNDERLINES_START_TITLE + strError + strDrop +
-                                       My.Resources.GO + My.Resources.CREATE_PROC_DEFAULT +
+                                       My.Resources.GO + My.Resources.CREATE_PROC_DEFAULT + spName +
                                        My.Resources.AS_5 + spText + My.Resources.GO + My.Resources.GO + My.Resources.SET_NO_Count_On +
                                        My.Resources.UNDERLINES_END_TITLE, CONFIG.CONN_STRING_BOOK)
                 strSuccess = spName

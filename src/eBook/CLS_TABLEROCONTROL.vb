@@ -1224,14 +1224,14 @@ Public Class CLS_TABLEROCONTROL
                     i += 1
                 Loop While i <= 3
             End If
-            frmCopiarTableObj.txtArchivoConfiguracion.Text = IIf(Not startFind, Mid(n.a(396789206) & CStr(_CVEAREATRABAJO) & CStr(nextId), 1, 19), Mid(_ARCHIVOCONFIGURACION, 1, 19))
+            frmCopiarTableObj.TxtNombreConfiguracionTablero.Text = IIf(Not startFind, Mid(n.a(396789206) & CStr(_CVEAREATRABAJO) & CStr(nextId), 1, 19), Mid(_ARCHIVOCONFIGURACION, 1, 19))
 
-            frmCopiarTableObj.txtArchivoConfiguracion.ReadOnly = startFind
-            frmCopiarTableObj.txtNombre.Text = Mid(_nombre & n.a(396815417) & CStr(nextId), 1, 49)
+            frmCopiarTableObj.TxtNombreConfiguracionTablero.ReadOnly = startFind
+            frmCopiarTableObj.TxtNombreTablero.Text = Mid(_nombre & n.a(396815417) & CStr(nextId), 1, 49)
             frmCopiarTableObj.ShowDialog()
             If frmCopiarTableObj.SELECCIONOK Then
-                nuevoidConfig = ModFunciones.sqlEscape(frmCopiarTableObj.txtArchivoConfiguracion.Text.Trim)
-                nuevoNombre = ModFunciones.sqlEscape(frmCopiarTableObj.txtNombre.Text.Trim)
+                nuevoidConfig = ModFunciones.sqlEscape(frmCopiarTableObj.TxtNombreConfiguracionTablero.Text.Trim)
+                nuevoNombre = ModFunciones.sqlEscape(frmCopiarTableObj.TxtNombreTablero.Text.Trim)
                 sql = n.a(396789186) & nuevoNombre & n.a(396781828) & nuevoidConfig & n.a(396788933) & CStr(_Id_In_CONFIGNAME) & n.a(396790667) & CStr(_Id_In_CONFIGNAME) & n.a(396808624)
 
                 sql &= IIf(Not startFind AndAlso nuevoidConfig.Trim.ToUpper <> _ARCHIVOCONFIGURACION.Trim.ToUpper, n.a(396790406) & nuevoidConfig & n.a(396790520) & ModFunciones.sqlEscape(_ARCHIVOCONFIGURACION) & n.a(396790505), String.Empty)

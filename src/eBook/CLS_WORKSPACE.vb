@@ -96,14 +96,14 @@ Namespace eBook
                             For Each ctrls As CTRL_SELFILTRO In frmFiltros.pnlAreaTrabajo.Controls
                                 If ctrls.tipoCampo = "DATE" OrElse ctrls.tipoCampo = "TIME" Then
                                     strSql = Replace(strSql, ctrls.nomFiltro.Trim().ToUpper, "'" & ctrls.dtpFiltro.Value.ToShortDateString & "'", 1, -1, CompareMethod.Binary)
-                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.dtpFiltro.Value.ToShortDateString, " AND " & ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.dtpFiltro.Value.ToShortDateString)
+                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.dtpFiltro.Value.ToShortDateString, " AND " & ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.dtpFiltro.Value.ToShortDateString)
 
                                 ElseIf ctrls.tipoCampo = "NUMERIC" OrElse ctrls.tipoCampo = "INTEGER" Then
                                     strSql = Replace(strSql, ctrls.nomFiltro.Trim().ToUpper, "'" & ctrls.txtFiltro.Text.Trim().Replace("'", "''") & "'", 1, -1, CompareMethod.Binary)
-                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim, " AND " & ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim)
+                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim, " AND " & ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim)
                                 Else
                                     strSql = Replace(strSql, ctrls.nomFiltro.Trim().ToUpper, ctrls.txtFiltro.Text.Trim().Replace("'", "''"), 1, -1, CompareMethod.Binary)
-                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim, " AND " & ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim)
+                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim, " AND " & ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim)
 
                                 End If
                             Next
@@ -174,13 +174,13 @@ Namespace eBook
                         If frmInputRQuest.CTRL_FILTERS IsNot Nothing Then
                             For Each ctrls As CTRL_SELFILTRO In frmInputRQuest.CTRL_FILTERS.pnlAreaTrabajo.Controls
                                 If ctrls.tipoCampo = "DATE" OrElse ctrls.tipoCampo = "TIME" Then
-                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.dtpFiltro.Value.ToShortDateString, " AND " & ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.dtpFiltro.Value.ToShortDateString)
+                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.dtpFiltro.Value.ToShortDateString, " AND " & ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.dtpFiltro.Value.ToShortDateString)
 
                                 ElseIf ctrls.tipoCampo = "NUMERIC" OrElse ctrls.tipoCampo = "INTEGER" Then
-                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim, " AND " & ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim)
+                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim, " AND " & ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim)
 
                                 Else
-                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim, " AND " & ctrls.lblFiltro.Text.Trim() & "=" & ctrls.lblCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim)
+                                    sqlInput = sqlInput & IIf(sqlInput = String.Empty, ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim, " AND " & ctrls.txtOperador.Text.Trim() & "=" & ctrls.txtNomCampo.Text.Trim() & "=" & ctrls.txtFiltro.Text.Trim)
                                 End If
 
                             Next
@@ -290,7 +290,7 @@ Namespace eBook
                 If tablainfo Is Nothing Then Exit Try
 
                 If tablainfo.Rows.Count > 0 Then
-                    selectname = tablainfo(0)("TABLA").ToString.Trim
+                    selectname = tablainfo.Rows(0)("TABLA").ToString.Trim
                 End If
             Catch ex As Exception
                 MessageBox.Show("Error al obtener los nombres de los bloques de detalle " & ex.Message)

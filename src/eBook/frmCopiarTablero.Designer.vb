@@ -85,7 +85,7 @@ Partial Class frmCopiarTablero
         'LblNombreTablero
         '
         Me.LblNombreTablero.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.LblNombreTablero.Location = New System.Drawing.Point(24, 32)
+        Me.LblNombreTablero.Location = New System.Drawing.Point(24, 64)
         Me.LblNombreTablero.Name = "LblNombreTablero"
         Me.LblNombreTablero.Size = New System.Drawing.Size(152, 16)
         Me.LblNombreTablero.TabIndex = 0
@@ -94,7 +94,7 @@ Partial Class frmCopiarTablero
         'LblNombreConfiguracionTablero
         '
         Me.LblNombreConfiguracionTablero.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.LblNombreConfiguracionTablero.Location = New System.Drawing.Point(24, 64)
+        Me.LblNombreConfiguracionTablero.Location = New System.Drawing.Point(24, 32)
         Me.LblNombreConfiguracionTablero.Name = "LblNombreConfiguracionTablero"
         Me.LblNombreConfiguracionTablero.Size = New System.Drawing.Size(152, 16)
         Me.LblNombreConfiguracionTablero.TabIndex = 1

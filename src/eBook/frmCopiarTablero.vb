@@ -66,7 +66,7 @@ Public Class frmCopiarTablero
         '                                    puede ser nulo.
         '
         If Me.TxtNombreConfiguracionTablero.Text.Trim = String.Empty Then ' ¿Tiene Nombre?
-            MessageBox.Show("Para el caso del Nombre del Nuevo Tablero, éste  NO puede ser nulo, ni se aceptan blancos o espacios." + _
+            MessageBox.Show("Para el caso del Nombre del Archivo de Configuración del Nuevo Tablero, éste  NO puede ser nulo, ni se aceptan blancos o espacios." + _
                                   " Verifique sus ENTRADAS y reintente.", "Validación de Información de Entrada", MessageBoxButtons.OK, MessageBoxIcon.Information) '<CodLoc+001+CodLoc>
             Me.TxtNombreConfiguracionTablero.Focus()
             Exit Sub
@@ -77,7 +77,7 @@ Public Class frmCopiarTablero
         '                                    puede ser nulo.
         '
         If Me.TxtNombreTablero.Text.Trim = String.Empty Then ' ¿Tiene Nombre?
-            MessageBox.Show("Para el caso del Nombre del Archivo de Configuración del Nuevo Tablero, éste  NO puede ser nulo, ni se aceptan blancos o espacios." + _
+            MessageBox.Show("Para el caso del Nombre del Nuevo Tablero, éste  NO puede ser nulo, ni se aceptan blancos o espacios." + _
                                     " Verifique sus ENTRADAS y reintente.", "Validación de Información de Entrada", MessageBoxButtons.OK, MessageBoxIcon.Information) '<CodLoc+001+CodLoc>
             Me.TxtNombreTablero.Focus()
             Exit Sub
