@@ -1136,7 +1136,7 @@ limpiar:
             Dim DatosC4 As String = String.Empty
             Dim IndexValue As Integer
             Dim Rows As DataTable
-            Dim dClas As CLS_TAB_EST
+            Dim dClas As CloushCA.CLS_TAB_EST
             Dim dsTableFootNote As DataTable
             Dim strQuery As String
 
@@ -1161,7 +1161,7 @@ limpiar:
                                 End Select
 
                                 If DatosC4.Trim <> String.Empty Then
-                                    dClas = New CLS_TAB_EST(dsTableFootNote.Rows(IndexValue)("TABLA_ESTRUCTURA"))
+                                    dClas = New CloushCA.CLS_TAB_EST(dsTableFootNote.Rows(IndexValue)("TABLA_ESTRUCTURA"))
                                     If dClas.CAMPO1.Trim <> String.Empty AndAlso dClas.TABNOM.Trim <> String.Empty Then
                                         strQuery = "SELECT " & dClas.CAMPO1 & " " & IIf(dClas.CAMPO2.Trim <> String.Empty, "," & dClas.CAMPO2 & " ", String.Empty) & (IIf(dClas.CAMPO3.Trim <> String.Empty, "," & dClas.CAMPO3 & " ", String.Empty)) & (IIf(dClas.CAMPO4.Trim <> String.Empty, "," & dClas.CAMPO4 & " ", String.Empty)) & " FROM " & dClas.TABNOM & " "
                                         Dim dtTmpCampo1 As DataTable = SqlHelper.ExecuteDatatable(strQuery & " WHERE 1=0", CONFIG.CONN_STRING_BOOK)
