@@ -29,7 +29,8 @@ Public Class SessionTests
     <Fact>
     Public Sub SessionVariablesArePutReadAndTheSessionCloses()
         db.Query("insert into user_sessions ([user], Closed) values ('TST', 0); select 1")
-        Dim vars As New CLS_SESS_VARS
+        Dim vars As CLS_SESS_VARS = Nothing
+        Assert.Empty(Dialogs.Answering(Sub() vars = New CLS_SESS_VARS))
         Dim sessionId = vars.getSessionId()
         Assert.NotEqual("", sessionId)
         Assert.True(vars.putVar("Year", "2026"))
@@ -39,14 +40,17 @@ Public Class SessionTests
         Assert.True(found)
         Assert.Equal("", vars.getVar("missing", found))
         Assert.False(found)
-        vars.closeSession()
+        Assert.Empty(Dialogs.Answering(Sub() vars.closeSession()))
         Assert.True(CBool(db.Query("select Closed from user_sessions where ID = " & sessionId).Rows(0)(0)))
     End Sub
 
     <Fact>
     Public Sub RelationalIdIsStoredAndUpdatedThroughTheProcedures()
-        CLS_IDRELACIONAL.GUARDAR_(7, 100)
-        CLS_IDRELACIONAL.ACTUALIZAR_(7, 100, 55)
+        Dim msgs = Dialogs.Answering(Sub()
+                                         CLS_IDRELACIONAL.GUARDAR_(7, 100)
+                                         CLS_IDRELACIONAL.ACTUALIZAR_(7, 100, 55)
+                                     End Sub)
+        Assert.Empty(msgs)
         Dim rows = db.Query("select CVE_ENC from PCIDRELACIONAL where CVE_BLOQ = 7 and NUM_DOC = 100")
         Assert.Equal(55, CInt(rows.Rows.Cast(Of DataRow).Single()(0)))
     End Sub
