@@ -97,3 +97,71 @@ CREATE TABLE [BOOK_MISSION_LINK] (
     [ESTATUS] CHAR(1) DEFAULT 'A'
 )
 GO
+
+-- Blocks: template fields, views, help tables and the password-protection tables of a book
+-- (CLS_BLOQUE, ModFunciones, CloushCA.CLS_TAB_EST). IMPORT_L1_<block> tables are made per block by the import.
+CREATE TABLE [Campos] (
+    [cve_campo] INT IDENTITY(1,1) PRIMARY KEY,
+    [nom_tabla] VARCHAR(128),
+    [nom_campo] VARCHAR(128) NOT NULL,
+    [descripcion] VARCHAR(100),
+    [tipo_dato] INT DEFAULT 0,
+    [campo_obligatorio] VARCHAR(1) DEFAULT '0',
+    [campo_plantilla] INT DEFAULT 0,
+    [tipo_seccion] VARCHAR(2),
+    [activo] BIT DEFAULT 1
+)
+GO
+-- cve_bloq holds the template (CVE_DOC) the field belongs to.
+CREATE TABLE [book_camposbloque] (
+    [cve_bloq] INT NOT NULL,
+    [fieldkey] INT NOT NULL,
+    [numerator] INT DEFAULT 0,
+    [ENCABEZADO] BIT DEFAULT 0
+)
+GO
+CREATE TABLE [DOCFS] (
+    [CVE_DOC] INT NOT NULL,
+    [NOM_VISTA] VARCHAR(128),
+    [DESCRIPCION] VARCHAR(100)
+)
+GO
+CREATE TABLE [TAB_EST] (
+    [Tab_id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Clave] VARCHAR(20),
+    [Descrip] VARCHAR(100),
+    [TabNom] VARCHAR(128),
+    [Campo1] VARCHAR(128), [Campo2] VARCHAR(128), [Campo3] VARCHAR(128),
+    [Campo4] VARCHAR(128), [Campo5] VARCHAR(128), [Campo6] VARCHAR(128),
+    [Header1] VARCHAR(50), [Header2] VARCHAR(50), [Header3] VARCHAR(50),
+    [Header4] VARCHAR(50), [Header5] VARCHAR(50), [Header6] VARCHAR(50),
+    [BLQMulti] INT,
+    [FilterId] INT,
+    [Estatus] INT DEFAULT 1
+)
+GO
+-- One row per book; one column per password table, holding its row count.
+CREATE TABLE [Books_In] (
+    [Book] INT NOT NULL PRIMARY KEY,
+    [Modules] INT NOT NULL DEFAULT 0,
+    [TabPassBook] INT DEFAULT 0,
+    [TabPuessBook] INT DEFAULT 0,
+    [TabGroupsBook] INT DEFAULT 0
+)
+GO
+CREATE TABLE [TabPassBook] (
+    [Template] VARCHAR(50), [Book] INT, [User] VARCHAR(20), [Groupid] VARCHAR(50), [Accid] VARCHAR(50),
+    [Accuser] VARCHAR(50), [Accname] VARCHAR(100), [Initial] VARCHAR(20), [ldescprc] VARCHAR(100),
+    [Fldname] VARCHAR(128), [Set_Type] VARCHAR(20), [Usercode] VARCHAR(50), [FireFunct] VARCHAR(50)
+)
+GO
+CREATE TABLE [TabPuessBook] (
+    [Template] VARCHAR(50), [Book] INT, [User] VARCHAR(20), [Groupid] VARCHAR(50),
+    [Ldescprc] VARCHAR(100), [hasFunc] VARCHAR(20), [Usercode] VARCHAR(50)
+)
+GO
+CREATE TABLE [TabGroupsBook] (
+    [Template] VARCHAR(50), [Book] INT, [User] VARCHAR(20), [Groupid] VARCHAR(50),
+    [Ldescprc] VARCHAR(100), [hasFunc] VARCHAR(20), [Usercode] VARCHAR(50)
+)
+GO

@@ -421,6 +421,7 @@ Namespace eBook
 
         Public Sub GetDatosBloque(ByVal CVE_BLOQ As Integer)
             Dim dtbloq As New DataTable
+            _cve_bloq = CVE_BLOQ
             Try
 
                 If _cve_bloq > 0 Then
@@ -459,6 +460,9 @@ Namespace eBook
                         If Not IsDBNull(drow("FHA_CREA")) Then
                             _fha_crea = drow("FHA_CREA")
                         End If
+                        If Not IsDBNull(drow("FHA_CIERR")) Then
+                            _FHA_CIERR = drow("FHA_CIERR")
+                        End If
 
                         If Not IsDBNull(drow("FOL_INIT")) Then
                             _FOL_INIT = drow("FOL_INIT")
@@ -473,6 +477,9 @@ Namespace eBook
                             _ULT_ACC = drow("ULT_ACC")
                         End If
                         _REPORTE = drow("REPORTE").ToString.Trim
+                        If Not IsDBNull(drow("PUESTO")) Then
+                            _puesto = drow("PUESTO")
+                        End If
                         _BlqXmes = drow("BLQXMES").ToString.Trim
                         _repblq = drow("REPBLQ").ToString.Trim
                         _proopc = drow("PROOPC").ToString.Trim
@@ -726,7 +733,7 @@ Namespace eBook
                         dr = datetabla.NewRow()
                         dr("cve_campo") = drow("cve_campo")
                         dr("descripcion") = drow("DESCRIPCION").ToString.Trim
-                        dr("nom_campo") = drow("descripcion").ToString.Trim
+                        dr("nom_campo") = drow("nom_campo").ToString.Trim
                         dr("nom_tabla") = drow("nom_tabla").ToString.Trim
                         dr("tipo_dato") = "DESCRIPCION"
                         dr("campo_obligatorio") = 0
@@ -737,7 +744,7 @@ Namespace eBook
                     Next
 
                     'Query del Detalle
-                    querys = "Select c.cve_campo, c.cve_campo as cve_aux, nom_tabla, nom_campo, descripcion, tipo_dato, campo_obligatorio, campo_plantilla, tipo_seccion From book_camposbloque cd inner join campos c on cd.fieldkey = c.cve_campo WHERE c.activo=1 and cve_bloq =" & _dtbloque.Rows(0)("CVE_DOC")
+                    querys = "Select c.cve_campo, c.cve_campo as cve_aux, nom_tabla, nom_campo, descripcion, tipo_dato, campo_obligatorio, campo_plantilla, tipo_seccion, ENCABEZADO From book_camposbloque cd inner join campos c on cd.fieldkey = c.cve_campo WHERE c.activo=1 and cve_bloq =" & _dtbloque.Rows(0)("CVE_DOC")
                     cmd.CommandText = querys
                     Dim adapdet As New SqlDataAdapter(cmd)
 
@@ -748,7 +755,7 @@ Namespace eBook
                         dr2 = datetabla.NewRow()
                         dr2("cve_campo") = drow("cve_campo")
                         dr2("descripcion") = drow("DESCRIPCION").ToString.Trim
-                        dr2("nom_campo") = drow("descripcion").ToString.Trim
+                        dr2("nom_campo") = drow("nom_campo").ToString.Trim
                         dr2("nom_tabla") = drow("nom_tabla").ToString.Trim
 
                         dr2("tipo_dato") = IIf(drow("tipo_dato") = 0, "TX", "F")
@@ -761,6 +768,8 @@ Namespace eBook
 
                         If CBool(drow("ENCABEZADO")) Then
                             dr2("tipo_seccion") = "EN"
+                        Else
+                            dr2("tipo_seccion") = "DT"
                         End If
                         dr2("campo_plantilla") = drow("campo_plantilla")
 
@@ -778,7 +787,7 @@ Namespace eBook
                         dr3 = datetabla.NewRow()
                         dr3("cve_campo") = drow("cve_campo")
                         dr3("descripcion") = drow("DESCRIPCION").ToString.Trim
-                        dr3("nom_campo") = drow("descripcion").ToString.Trim
+                        dr3("nom_campo") = drow("nom_campo").ToString.Trim
                         dr3("nom_tabla") = drow("nom_tabla").ToString.Trim
 
                         dr3("tipo_dato") = "AREA_TRABAJO"
@@ -1161,7 +1170,7 @@ limpiar:
                                 End Select
 
                                 If DatosC4.Trim <> String.Empty Then
-                                    dClas = New CloushCA.CLS_TAB_EST(dsTableFootNote.Rows(IndexValue)("TABLA_ESTRUCTURA"))
+                                    dClas = New CloushCA.CLS_TAB_EST(dsTableFootNote.Rows(IndexValue)("HelpId"))
                                     If dClas.CAMPO1.Trim <> String.Empty AndAlso dClas.TABNOM.Trim <> String.Empty Then
                                         strQuery = "SELECT " & dClas.CAMPO1 & " " & IIf(dClas.CAMPO2.Trim <> String.Empty, "," & dClas.CAMPO2 & " ", String.Empty) & (IIf(dClas.CAMPO3.Trim <> String.Empty, "," & dClas.CAMPO3 & " ", String.Empty)) & (IIf(dClas.CAMPO4.Trim <> String.Empty, "," & dClas.CAMPO4 & " ", String.Empty)) & " FROM " & dClas.TABNOM & " "
                                         Dim dtTmpCampo1 As DataTable = SqlHelper.ExecuteDatatable(strQuery & " WHERE 1=0", CONFIG.CONN_STRING_BOOK)

@@ -243,7 +243,8 @@ Namespace eBook
                                                   Chr(39) & sqlEscape(row("ldescprc").ToString.Trim) & Chr(39) & "," &
                                                   Chr(39) & sqlEscape(row("Fldname").ToString.Trim) & Chr(39) & "," &
                                                   Chr(39) & sqlEscape(row("Set_Type").ToString.Trim) & Chr(39) & "," &
-                                                  Chr(39) & sqlEscape(row("Usercode").ToString.Trim) & Chr(39) & ")", CONFIG.CONN_STRING_BOOK)
+                                                  Chr(39) & sqlEscape(row("Usercode").ToString.Trim) & Chr(39) & "," &
+                                                  Chr(39) & sqlEscape(row("FireFunct").ToString.Trim) & Chr(39) & ")", CONFIG.CONN_STRING_BOOK)
                     Next
                     SqlHelper.ExecuteNonQuery("Update Books_In set" & " " & "Modules" & "=" & "Modules" & "+1," & " " & tableName & "=" & dtTabPass.Rows.Count & " " & "where Book=" & Chr(39) & bookCode & Chr(39), CONFIG.CONN_STRING_BOOK)
                 End If
