@@ -830,7 +830,7 @@ Public Class CLS_TABLEROCONTROL
                     _DTBASESTATEMENT.Tables.Add(detalleTemp)
                 Else
                     _DTBASESTATEMENT.Tables(SaveInCell).Rows.Clear()
-                    For Each ValueTmp As DataRow In _DTDETALLETEMP.Tables(0).Rows
+                    For Each ValueTmp As DataRow In tablaSource.Rows
                         _DTBASESTATEMENT.Tables(SaveInCell).ImportRow(ValueTmp)
                     Next
                 End If
@@ -867,7 +867,7 @@ Public Class CLS_TABLEROCONTROL
                         filasfilter_ = _NIVELES.Select(n.a(396818445), n.a(396781138))
                         If filasfilter_.Length >= celdas.Length Then
                             For elem As Integer = 0 To celdas.Length - 1
-                                cnf = _DASHBOARD.Columns(filasfilter_(elem)(n.a(396781077)).ToString.Trim)
+                                cnf = _SOURCEPRINCIPAL.Columns(filasfilter_(elem)(n.a(396781077)).ToString.Trim)
                                 Select Case cnf.DataType.ToString().Trim
                                     Case n.a(396787943), n.a(396787931)
                                         RIFS &= filasfilter_(elem)(n.a(396781077)).ToString.Trim & n.a(396787917) & celdas(elem).Trim & n.a(396787770)
@@ -878,7 +878,7 @@ Public Class CLS_TABLEROCONTROL
                             If RIF_SC.Trim <> String.Empty Then
                                 filasfilter_ = _NIVELES.Select(n.a(396818509))
                                 If filasfilter_.Length > 0 Then
-                                    cnf = _DASHBOARD.Columns(filasfilter_(0)(n.a(396781077)).ToString.Trim)
+                                    cnf = _SOURCEPRINCIPAL.Columns(filasfilter_(0)(n.a(396781077)).ToString.Trim)
                                     Select Case cnf.DataType.ToString().Trim
                                         Case n.a(396787943), n.a(396787931)
                                             RIFS &= filasfilter_(0)(n.a(396781077)).ToString.Trim & n.a(396787917) & RIF_SC.Trim & n.a(396787770)
@@ -891,7 +891,7 @@ Public Class CLS_TABLEROCONTROL
                             objFila = tablefil.NewRow()
                             For Each c As DataColumn In tablefil.Columns
                                 Try
-                                    objFila(c.ColumnName.Trim) = _DASHBOARD.Compute(n.a(396787729) & c.ColumnName.Trim & n.a(396787742), RIFS)
+                                    objFila(c.ColumnName.Trim) = _SOURCEPRINCIPAL.Compute(n.a(396787729) & c.ColumnName.Trim & n.a(396787742), RIFS)
                                 Catch
                                 End Try
                             Next
@@ -1142,7 +1142,7 @@ Public Class CLS_TABLEROCONTROL
                     filaTemporalNueva = _DTDETALLETEMP.Tables(niveltmp - 1).NewRow()
                     For Each cnv As DataColumn In _DTDETALLETEMP.Tables(niveltmp - 1).Columns
                         Try
-                            filaTemporalNueva(cnv.ColumnName.Trim) = 0
+                            filaTemporalNueva(cnv.ColumnName.Trim) = filasInferior.Rows(0)(cnv.ColumnName.Trim)
                         Catch
                             Continue For
                         End Try
@@ -1174,7 +1174,7 @@ Public Class CLS_TABLEROCONTROL
                     filaTemporalNueva = _DTDETALLETEMP.Tables(niveltmp - 1).NewRow()
                     For Each cnv As DataColumn In _DTDETALLETEMP.Tables(niveltmp - 1).Columns
                         Try
-                            filaTemporalNueva(cnv.ColumnName.Trim) = 0
+                            filaTemporalNueva(cnv.ColumnName.Trim) = filasInferior.Rows(0)(cnv.ColumnName.Trim)
                         Catch
                             Continue For
                         End Try
@@ -1404,6 +1404,7 @@ Public Class CLS_TABLEROCONTROL
         Catch ex As Exception
             MessageBox.Show(n.a(396795342) & ex.TargetSite.Name & n.a(396774992) & ex.Message, n.a(396775006), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+        Return -1
     End Function
     Public Shared Function SPBASENAME() As String
         Return n.a(396795165)
