@@ -1,7 +1,8 @@
 ' Stands in for Microsoft SQL Server, which can't be had here: rewrites the tokens of one T-SQL
 ' statement or expression into SQLite's dialect, one small pass per form:
 '   Names     [x] -> "x", schema prefixes (dbo., ebook., ...) dropped, sys.* / INFORMATION_SCHEMA.* /
-'             sysobjects -> the stand-in's catalogue views, table hints WITH (NOLOCK) / (NOLOCK) dropped
+'             sysobjects -> the stand-in's catalogue views, table hints WITH (NOLOCK) / (NOLOCK) dropped,
+'             a reserved word as a qualifier (column.x) refused as SQL Server refuses it
 '   Specials  @@IDENTITY, SCOPE_IDENTITY(), @@ROWCOUNT, GETDATE() ..., renamed functions (ISNULL, LEN ...)
 '   Casts     CAST(x AS t) / CONVERT(t, x [, style]) -> SQLite casts or the stand-in's functions
 '   Tops      SELECT TOP n ... -> SELECT ... LIMIT n
@@ -41,6 +42,20 @@ Namespace SqlServerStandIn
             {"sys.all_objects", "sys_objects"}, {"information_schema.tables", "info_tables"},
             {"information_schema.columns", "info_columns"}, {"information_schema.routines", "info_routines"},
             {"sysobjects", "sys_objects"}, {"syscolumns", "sys_syscolumns"}}
+
+        ''' <summary>T-SQL's reserved keywords: SQL Server takes none of them unbracketed as a name, SQLite takes many.</summary>
+        Private ReadOnly Reserved As New HashSet(Of String)(("ADD ALL ALTER AND ANY AS ASC AUTHORIZATION BACKUP BEGIN BETWEEN BREAK BROWSE BULK BY CASCADE " &
+            "CASE CHECK CHECKPOINT CLOSE CLUSTERED COALESCE COLLATE COLUMN COMMIT COMPUTE CONSTRAINT CONTAINS CONTAINSTABLE CONTINUE " &
+            "CONVERT CREATE CROSS CURRENT CURRENT_DATE CURRENT_TIME CURRENT_TIMESTAMP CURRENT_USER CURSOR DATABASE DBCC DEALLOCATE " &
+            "DECLARE DEFAULT DELETE DENY DESC DISK DISTINCT DISTRIBUTED DOUBLE DROP DUMP ELSE END ERRLVL ESCAPE EXCEPT EXEC EXECUTE " &
+            "EXISTS EXIT EXTERNAL FETCH FILE FILLFACTOR FOR FOREIGN FREETEXT FREETEXTTABLE FROM FULL FUNCTION GOTO GRANT GROUP HAVING " &
+            "HOLDLOCK IDENTITY IDENTITY_INSERT IDENTITYCOL IF IN INDEX INNER INSERT INTERSECT INTO IS JOIN KEY KILL LEFT LIKE LINENO " &
+            "LOAD MERGE NATIONAL NOCHECK NONCLUSTERED NOT NULL NULLIF OF OFF OFFSETS ON OPEN OPENDATASOURCE OPENQUERY OPENROWSET " &
+            "OPENXML OPTION OR ORDER OUTER OVER PERCENT PIVOT PLAN PRECISION PRIMARY PRINT PROC PROCEDURE PUBLIC RAISERROR READ " &
+            "READTEXT RECONFIGURE REFERENCES REPLICATION RESTORE RESTRICT RETURN REVERT REVOKE RIGHT ROLLBACK ROWCOUNT ROWGUIDCOL RULE " &
+            "SAVE SCHEMA SECURITYAUDIT SELECT SESSION_USER SET SETUSER SHUTDOWN SOME STATISTICS SYSTEM_USER TABLE TABLESAMPLE TEXTSIZE " &
+            "THEN TO TOP TRAN TRANSACTION TRIGGER TRUNCATE TRY_CONVERT TSEQUAL UNION UNIQUE UNPIVOT UPDATE UPDATETEXT USE USER VALUES " &
+            "VARYING VIEW WAITFOR WHEN WHERE WHILE WITH WRITETEXT").Split(" "c), StringComparer.OrdinalIgnoreCase)
 
         Private ReadOnly Boundaries As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
             "SELECT", "FROM", "WHERE", "AND", "OR", "NOT", "AS", "ON", "JOIN", "INNER", "LEFT", "RIGHT", "OUTER",
@@ -97,6 +112,8 @@ Namespace SqlServerStandIn
                             j += 2
                         End If
                     End While
+                    ' a reserved word as a qualifier (column.code) is a syntax error in SQL Server
+                    If parts.Count >= 2 AndAlso Not t.Quoted AndAlso Reserved.Contains(t.Text) Then Throw New TSqlException("Incorrect syntax near the keyword '" & t.Text & "'.", 156)
                     Dim key = String.Join(".", parts.Select(Function(x) x.Text))
                     If Views.ContainsKey(key) Then
                         o.Add(Tok.Word(Views(key))) : i = j : Continue While
