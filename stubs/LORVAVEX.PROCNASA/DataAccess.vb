@@ -1,6 +1,7 @@
 ' Stand-in for the maker's LORVAVEX.PROCNASA.DataAccess, which can't be had here: runs the SQL it is given
 ' through System.Data.SqlClient on the connection string it is given (SQL first, then the connection string).
 Imports System.Data.SqlClient
+Imports System.Text.RegularExpressions
 
 Namespace LORVAVEX.PROCNASA.DataAccess
     Public Class SqlHelper
@@ -11,11 +12,21 @@ Namespace LORVAVEX.PROCNASA.DataAccess
             End Using
         End Function
 
+        ''' <summary>Lines holding only GO split the script into batches, run in turn, as SQL Server's client
+        ''' tools do (the server itself takes no GO); gives the rows affected in all.</summary>
         Public Shared Function ExecuteNonQuery(sql As String, connectionString As String) As Integer
-            Using cn As New SqlConnection(connectionString), cmd As New SqlCommand(sql, cn)
+            Dim rows = -1
+            Using cn As New SqlConnection(connectionString)
                 cn.Open()
-                Return cmd.ExecuteNonQuery()
+                For Each batch In Regex.Split(sql, "^[ \t]*go[ \t\r]*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+                    If batch.Trim() = "" Then Continue For
+                    Using cmd As New SqlCommand(batch, cn)
+                        Dim n = cmd.ExecuteNonQuery()
+                        If n >= 0 Then rows = Math.Max(rows, 0) + n
+                    End Using
+                Next
             End Using
+            Return rows
         End Function
 
         Public Shared Function ExecuteDatatable(sql As String, connectionString As String) As DataTable
