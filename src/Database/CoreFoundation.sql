@@ -97,3 +97,102 @@ CREATE TABLE [BOOK_MISSION_LINK] (
     [ESTATUS] CHAR(1) DEFAULT 'A'
 )
 GO
+
+-- Prompt configuration and spreadsheet import settings (CLS_CONFIGIMPORTEXCEL, CLS_FILE_VIRTUAL_CNF, model.vb)
+-- hdr0000 holds the id of the config book, the block whose TAB_ENC is the prompt table.
+CREATE TABLE [hdr0000] (
+    [bookId] INT NOT NULL
+)
+GO
+CREATE TABLE [Config] (
+    [ConfigName] VARCHAR(50) NOT NULL,
+    [ConfigValue] VARCHAR(128),
+    [BookId] INT
+)
+GO
+CREATE TABLE [BookPromptConfig] (
+    [BookID] INT,
+    [IMPORT_AUD_USUARIO] VARCHAR(20),
+    [IMPORT_AUD_FECHA] DATETIME,
+    [ListOrder] INT,
+    [Prompt] VARCHAR(100),
+    [HelpId] INT,
+    [TemplateId] INT NOT NULL
+)
+GO
+-- A report's prompts; insertPromptsinReport writes every column in this order.
+CREATE TABLE [BookReportVariables] (
+    [varFieldID] INT NOT NULL,
+    [PromptId] INT NOT NULL,
+    [Prompt] VARCHAR(100),
+    [Help1] VARCHAR(1), [Help2] VARCHAR(1), [Help3] VARCHAR(1), [Help4] VARCHAR(1), [Help5] VARCHAR(1),
+    [PromptInclude] VARCHAR(1),
+    [NombreUsuario] VARCHAR(50)
+)
+GO
+INSERT INTO [Config] ([ConfigName], [ConfigValue]) VALUES ('tabla_config', 'BookPromptConfig')
+INSERT INTO [Config] ([ConfigName], [ConfigValue]) VALUES ('BookReportVariables', 'BookReportVariables')
+GO
+CREATE TABLE [BookConfiguration] (
+    [Code] INT IDENTITY(1,1) PRIMARY KEY,
+    [bookCode] INT,
+    [Templatecode] INT NOT NULL,
+    [workSheetName] VARCHAR(100),
+    [bookName] VARCHAR(100),
+    [lastImportedDate] DATETIME NOT NULL DEFAULT GETDATE(),
+    [lastFileImported] VARCHAR(255),
+    [incCol] VARCHAR(1),
+    [colNAme] VARCHAR(128),
+    [type] VARCHAR(50),
+    [keyCol] VARCHAR(128),
+    [origCol] VARCHAR(128)
+)
+GO
+CREATE TABLE [BookImportConfig] (
+    [bookCode] INT NOT NULL,
+    [templateCode] INT NOT NULL,
+    [SheetName] VARCHAR(100),
+    [bookname] VARCHAR(100),
+    [lastimportdate] DATETIME NOT NULL DEFAULT GETDATE(),
+    [lastfileimported] VARCHAR(255),
+    [IncludeColumn] VARCHAR(1),
+    [ColumnName] VARCHAR(128),
+    [ColumnType] VARCHAR(50),
+    [templateHeader] INT,
+    [headergidx] INT
+)
+GO
+CREATE TABLE [bookImportintestation] (
+    [templateCode] INT NOT NULL,
+    [templateHeader] INT NOT NULL,
+    [headergidx] INT
+)
+GO
+CREATE TABLE [m_bk_books] (
+    [code] INT NOT NULL PRIMARY KEY,
+    [description] VARCHAR(100)
+)
+GO
+CREATE TABLE [m_bk_topics] (
+    [code] INT NOT NULL PRIMARY KEY,
+    [description] VARCHAR(100)
+)
+GO
+-- commonTemplate < 0: a template of its own; > 0: a common template.
+CREATE TABLE [m_bk_tp_templates] (
+    [code] INT NOT NULL PRIMARY KEY,
+    [description] VARCHAR(100),
+    [topicCode] INT,
+    [commonTemplate] INT NOT NULL DEFAULT 0
+)
+GO
+CREATE TABLE [m_bk_tp_columns] (
+    [templateCode] INT,
+    [topicCode] INT,
+    [code] VARCHAR(50),
+    [description] VARCHAR(100),
+    [type] VARCHAR(50),
+    [idx] INT,
+    [ColumnType] VARCHAR(50)
+)
+GO

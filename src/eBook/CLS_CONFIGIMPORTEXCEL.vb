@@ -30,7 +30,7 @@ Public Class CLS_CONFIGIMPORTEXCEL
         Try
             result = SqlHelper.ExecuteNonQuery("insert into " & _TABLA_ENC & " (BookID,IMPORT_AUD_USUARIO, IMPORT_AUD_FECHA, ListOrder,Prompt,HelpId,TemplateId) select " &
                                                  _bookId & " ,'" & Replace(gUsuario.Iniciales, "'", "''") & "',GETDATE(),'" &
-                                                 ListOrder & "','" & Replace(prompt, "'", "''") & "','" & Replace(HelpId, "'", "''") & "','" & TemplateId & "' from " & _TABLA_ENC & " group by BookID",
+                                                 ListOrder & "','" & Replace(prompt, "'", "''") & "','" & Replace(HelpId, "'", "''") & "','" & TemplateId & "'",
                                                  CONFIG.CONN_STRING_BOOK)
             Return result
         Catch ex As Exception
@@ -255,13 +255,13 @@ Public Class CLS_CONFIGIMPORTEXCEL
                             For j = 0 To arrayCampos.Length - 1
                                 'for each campo configenc comprueba si se activo en dttPromptReport el checkbox y lo marca con X
                                 If arrayCampos(j).Trim <> String.Empty Then
-                                    q &= IIf(q.Trim = String.Empty, IIf(Not IsDBNull(row(arrayCampos(j))) AndAlso row(arrayCampos(j)) = True, "X", String.Empty), "," & IIf(Not IsDBNull(row(arrayCampos(j))) AndAlso row(arrayCampos(j)) = True, "X", String.Empty))
+                                    q &= IIf(q.Trim = String.Empty, IIf(Not IsDBNull(row(arrayCampos(j))) AndAlso row(arrayCampos(j)) = True, "'X'", "''"), "," & IIf(Not IsDBNull(row(arrayCampos(j))) AndAlso row(arrayCampos(j)) = True, "'X'", "''"))
                                 Else
-                                    q &= IIf(q.Trim = String.Empty, String.Empty, "NULL")
+                                    q &= IIf(q.Trim = String.Empty, "NULL", ",NULL")
                                 End If
                             Next
                             SqlHelper.ExecuteNonQuery("insert into " & TABLA_ENC & " VALUES(" &
-                                                      idReport & "," & CLng(row("PromptId")) & ",'" & Replace(row("prompt").ToString().Trim, "'", "''") & "'," & q & "," & IIf(Not IsDBNull(row("promptinclude")) AndAlso row("promptinclude") = True, "X", String.Empty) & ",NULL" &
+                                                      idReport & "," & CLng(row("PromptId")) & ",'" & Replace(row("prompt").ToString().Trim, "'", "''") & "'," & q & "," & IIf(Not IsDBNull(row("promptinclude")) AndAlso row("promptinclude") = True, "'X'", "''") & ",NULL" &
                                           ")", CONFIG.CONN_STRING_BOOK)
                         Next
 

@@ -152,7 +152,7 @@ Namespace eBook
                 If cantidad > 0 Then
                     m_workSheetName = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.WORKSHEET_NAME).ToString.Trim
                     m_bookName = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.BOOK_NAME).ToString().Trim
-                    m_bookCode = bookCode
+                    m_bookCode = codeMax
                     m_templateCode = templatecode
                     m_lastImportedDate = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_IMPORTED_DATE)
                     m_lastFileImported = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_FILE_IMPORTED)

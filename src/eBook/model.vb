@@ -126,7 +126,7 @@ Public Class CLS_EXCEL_IMPORT_CNF
             If nrows > 0 Then
                 WorkSheetName = myDataset.Tables("Dataset").Rows(0).Item("SheetName").ToString.Trim
                 BookName = myDataset.Tables("Dataset").Rows(0).Item("bookname").ToString.Trim
-                bookCode = bookCode
+                bookCode = myDataset.Tables("Dataset").Rows(0).Item("bookcode")
                 Me.templateCode = templatecode
                 lastImportDate = myDataset.Tables("Dataset").Rows(0).Item("lastimportdate")
                 lastFileImported = myDataset.Tables("Dataset").Rows(0).Item("lastfileimported")
@@ -175,7 +175,7 @@ Public Class CLS_EXCEL_IMPORT_CNF
             ' Saving replaces the whole set for this key. One delete is followed by one insert per
             ' column, and each insert is preceded by a "go" line in a single batch.
             sql = "delete from BookImportConfig where bookCode=" & bookCode & " and templateCode = " & templateCode & " and bookname = '" & Replace(BookName, "'", "''") & "'" & vbCrLf
-            sqlInsert = "go" & vbCrLf & "insert into BookImportConfig (bookcode, templatecode, SheetName, bookname, ColumnName, ColumnType,templateHeader, headergidx ) values( "
+            sqlInsert = "go" & vbCrLf & "insert into BookImportConfig (bookcode, templatecode, SheetName, bookname, lastfileimported, IncludeColumn, ColumnName, ColumnType ) values( "
             ' IncludeColumn sets the row count, so ColumnName and ColumnType must be at least as
             ' long or indexing throws inside the Try.
             ncol = IncludeColumn.Length
@@ -194,7 +194,7 @@ Public Class CLS_EXCEL_IMPORT_CNF
     ''' </summary>
     Public Shared Function getConfigInfo(ByVal templateId As Integer) As DataTable
         Try
-            Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable("SELECT        topic.code AS topicCode, topic.description AS topicDescription, column.code AS column_code, column.description AS column_description, column.idx AS idx FROM            m_bk_tp_columns AS column INNER JOIN               m_bk_topics AS topic ON column.topicCode = topic.code INNER JOIN              m_bk_tp_templates AS template ON topic.code = template.topicCode Where                 (template.code = " & templateId & ") ORDER BY column.idx", LORVAVEX.PROCNASA.GLOBAL.CONFIG.CONN_STRING_BOOK)
+            Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable("SELECT        topic.code AS topicCode, topic.description AS topicDescription, [column].code AS column_code, [column].description AS column_description, [column].idx AS idx FROM            m_bk_tp_columns AS [column] INNER JOIN               m_bk_topics AS topic ON [column].topicCode = topic.code INNER JOIN              m_bk_tp_templates AS template ON topic.code = template.topicCode Where                 (template.code = " & templateId & ") ORDER BY [column].idx", LORVAVEX.PROCNASA.GLOBAL.CONFIG.CONN_STRING_BOOK)
         Catch ex As Exception
             MessageBox.Show("Errore in recupero configurazione tracciato: " + ex.Message, "errore")
             Return Nothing
@@ -213,7 +213,7 @@ Public Class CLS_EXCEL_IMPORT_CNF
             Dim querystring = "Delete from m_bk_tp_columns where templateCode=" & templateId & vbCrLf
             Dim goLine = "go" & vbCrLf
             For i As Integer = 1 To dt.Rows.Count
-                querystring &= goLine & "insert into  m_bk_tp_columns (templateCode, description,code, type, idx ) values (" & templateId & ",'" & dt.Rows(i - 1)("description").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("code").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("type").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("idx").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("ColumnType").ToString.Trim.Replace("'", "''") & "')" & vbCrLf
+                querystring &= goLine & "insert into  m_bk_tp_columns (templateCode, description,code, type, idx, ColumnType ) values (" & templateId & ",'" & dt.Rows(i - 1)("description").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("code").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("type").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("idx").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("ColumnType").ToString.Trim.Replace("'", "''") & "')" & vbCrLf
             Next
             LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(querystring, LORVAVEX.PROCNASA.GLOBAL.CONFIG.CONN_STRING_BOOK)
             Return 0
