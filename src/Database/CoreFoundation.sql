@@ -97,3 +97,188 @@ CREATE TABLE [BOOK_MISSION_LINK] (
     [ESTATUS] CHAR(1) DEFAULT 'A'
 )
 GO
+
+-- Templates, their fields, field help, header tabs and internal books (CLS_PLANTILLA, CLS_ControlBase,
+-- CLS_GridColumnBase, CLS_TEMPLATEENCPAGES, CLS_INTERNALBOOKSTRUCT, CLS_INTERNALBOOK)
+CREATE SCHEMA ebook
+GO
+CREATE TABLE ebook.[TEMPLATECONFIGS] (
+    [id] INT IDENTITY(1,1) PRIMARY KEY,
+    [template_id] INT,
+    [template_desc] VARCHAR(50) NOT NULL,
+    [template_longitud] INT DEFAULT 256,
+    [parent_template_id] INT DEFAULT 0,
+    [template_type] INT DEFAULT 0,
+    [template_user] VARCHAR(50),
+    [template_block] INT DEFAULT 0,
+    [template_status] CHAR(1) DEFAULT 'A',
+    [common_template] INT DEFAULT 0
+)
+GO
+-- A template is the document of an internal book: DOCUMENTO and PLANTILLA find it by name, PLANTILLA with its block.
+CREATE VIEW [DOCUMENTO] AS
+    SELECT [id] AS [CVE_DOC], [template_desc] AS [DESC_DOC], CASE [template_status] WHEN 'A' THEN 'ACTIVO' ELSE 'INACTIVO' END AS [ESTADO]
+    FROM ebook.[TEMPLATECONFIGS]
+GO
+CREATE VIEW [PLANTILLA] AS
+    SELECT d.[CVE_DOC] AS [CVE_PLA], d.[DESC_DOC], d.[ESTADO], b.[CVE_BLOQ] AS [TIPO_BLOQ]
+    FROM [DOCUMENTO] d LEFT JOIN [BLOQUES] b ON b.[CVE_DOC] = d.[CVE_DOC]
+GO
+CREATE PROCEDURE eb_saveplantilla @TIPO_DOC INT, @DESC_DOC VARCHAR(50), @ULT_PASW VARCHAR(50), @ALTO_PNLENC INT, @PLANTILLAPADRE INT,
+    @CVE_BLOQ INT, @ESTATUS CHAR(1), @CommonTemplate INT, @accion VARCHAR(10)
+AS
+    DECLARE @id INT
+    IF @accion = 'insert'
+    BEGIN
+        INSERT INTO ebook.[TEMPLATECONFIGS] ([template_desc], [template_longitud], [parent_template_id], [template_type], [template_user], [template_block], [template_status], [common_template])
+        VALUES (@DESC_DOC, @ALTO_PNLENC, @PLANTILLAPADRE, @TIPO_DOC, @ULT_PASW, @CVE_BLOQ, @ESTATUS, @CommonTemplate)
+        SET @id = SCOPE_IDENTITY()
+        UPDATE ebook.[TEMPLATECONFIGS] SET [template_id] = @id WHERE [id] = @id
+    END
+    SELECT @id AS [CVE_DOC]
+GO
+CREATE PROCEDURE eb_get_template_conf @id INT
+AS
+    SELECT [template_type] AS [TIPO_DOC], [template_desc] AS [DESC_DOC], [template_user] AS [ULT_PASW], [template_longitud] AS [ALTO_PNLENC],
+        [parent_template_id] AS [PLANTILLAPADRE], [template_block] AS [CVE_BLOQ], [template_status] AS [ESTATUS]
+    FROM ebook.[TEMPLATECONFIGS] WHERE [id] = @id
+GO
+-- Action 4 deletes the template (CLS_PLANTILLA.deletelog passes its id twice).
+CREATE PROCEDURE eb_save_import_configuration @template_id INT, @book_id INT, @accion INT
+AS
+    IF @accion = 4
+        DELETE FROM ebook.[TEMPLATECONFIGS] WHERE [id] = @template_id
+    SELECT @@ROWCOUNT
+GO
+-- The views of a template are the templates made from it.
+CREATE PROCEDURE eb_views_fromTemplate @id INT
+AS
+    SELECT [template_id], [template_desc] FROM ebook.[TEMPLATECONFIGS] WHERE [parent_template_id] = @id ORDER BY [template_desc]
+GO
+-- Header fields of a template (CLS_ControlBase.Insert/Update_): capture fields carry cmdtype, text fields a letter,
+-- data fields neither.
+CREATE TABLE [baseNG_ControlesEbook] (
+    [composite_ID] INT IDENTITY(1,1) PRIMARY KEY,
+    [ID] INT, [idPlantilla] INT, [descripcion] VARCHAR(50), [cmdtype] VARCHAR(1), [configuracion] INT DEFAULT 0,
+    [obligatorio] VARCHAR(1), [posX] INT, [posY] INT, [idLinkaCapitulo] INT, [longitud] INT, [tabindex] INT, [width] INT,
+    [nombreColumna] VARCHAR(50), [campo_padre] VARCHAR(50), [campo_filtro] VARCHAR(50), [NombreCampoBNG] VARCHAR(50),
+    [EsCampoLlaveBNG] VARCHAR(2), [tablaBNG] INT DEFAULT 0, [oculto] VARCHAR(2), [ActualizaChecka] VARCHAR(2), [password] VARCHAR(2),
+    [TablaPassword] INT, [webservice] VARCHAR(50), [duplicado] VARCHAR(2), [multiple] VARCHAR(2), [sololectura] VARCHAR(2),
+    [esCampoBase] VARCHAR(1), [relacional] VARCHAR(2), [nombre] VARCHAR(50), [documentacion] VARCHAR(200),
+    [validacion] VARCHAR(200), [formula] VARCHAR(1000), [letra] VARCHAR(2), [OrdenCalculo] INT, [LinkToBook] INT, [LinkaVista] INT,
+    [validacionEspecial] VARCHAR(200), [funcionEspecial] VARCHAR(200), [funcionAutomatica] VARCHAR(200), [DefValue] VARCHAR(200),
+    [HourType] INT, [PAGEINDEX] INT, [multilinea] VARCHAR(1), [FieldIsEmail] INT, [EnvironmentVariable] INT,
+    [DisplayFormat] VARCHAR(50), [FunctionInParameters] VARCHAR(200), [FunctionOutParameters] VARCHAR(200)
+)
+GO
+CREATE TABLE [baseNG_ControlesEbookPlantilla] (
+    [composite_ID] INT, [nombre] VARCHAR(50), [descripcion] VARCHAR(50), [configuracion] INT DEFAULT 0, [longitud] INT, [width] INT,
+    [campo_padre] VARCHAR(50), [campo_filtro] VARCHAR(50), [NombreCampoBNG] VARCHAR(50), [EsCampoLlaveBNG] VARCHAR(2), [tablaBNG] INT,
+    [password] VARCHAR(2), [tablapassword] INT, [webservice] VARCHAR(50), [duplicado] VARCHAR(2), [multiple] VARCHAR(2),
+    [relacional] VARCHAR(2), [documentacion] VARCHAR(200), [validacion] VARCHAR(200), [formula] VARCHAR(1000), [OrdenCalculo] INT,
+    [LinkToBook] INT, [LinkaVista] INT, [validacionEspecial] VARCHAR(200), [funcionEspecial] VARCHAR(200),
+    [funcionAutomatica] VARCHAR(200), [HourType] INT, [multilinea] VARCHAR(1), [FieldIsEmail] INT,
+    [FunctionInParameters] VARCHAR(200), [FunctionOutParameters] VARCHAR(200)
+)
+GO
+-- A field with a library table (tablaBNG) is shown as a list.
+CREATE PROCEDURE eb_getTemplateFields @id INT, @tipo_sec VARCHAR(20) = NULL
+AS
+    SELECT CASE WHEN [tablaBNG] > 0 THEN 1 ELSE 0 END AS [ESLIBRERIA], [descripcion] AS [NOMBRE], [obligatorio] AS [OBLIGATORIO], [configuracion] AS [CONFIGURACION],
+        [campo_padre] AS [CAMPOPADRE], [campo_filtro] AS [CAMPOFILTRO], [tablaBNG] AS [TABLA_BNG], [NombreCampoBNG] AS [NOMBRE_CAMPO_BNG],
+        [EsCampoLlaveBNG] AS [ES_CAMPO_LLAVE_BNG], [idPlantilla] AS [Id_Template], [oculto] AS [Oculto], [sololectura] AS [SoloLectura],
+        [longitud] AS [Longitud], [width] AS [WIDTH], [tabindex] AS [TABINDEX], [composite_ID] AS [ID_Datos], [duplicado] AS [Duplicado],
+        [multiple] AS [ESMULTIPLE], [esCampoBase] AS [ESCAMPOBASE], [relacional] AS [RELACIONADO], [nombre] AS [CLAVE], [documentacion] AS [DOCUMENTACION],
+        [validacionEspecial] AS [VALIDACIONESP], [funcionEspecial] AS [FUNCIONESP], [funcionAutomatica] AS [FUNCIONAUTO], [DefValue], [HourType] AS [UseTime]
+    FROM [baseNG_ControlesEbook] WHERE [idPlantilla] = @id AND [cmdtype] IS NOT NULL ORDER BY [tabindex]
+GO
+CREATE PROCEDURE eb_getTemplateImage @id INT, @tipo_sec VARCHAR(20) = NULL
+AS
+    SELECT [descripcion] AS [IMAGENES], [obligatorio] AS [Mandatory], [configuracion] AS [CONFIGURACION], [campo_padre] AS [CAMPOPADRE],
+        [campo_filtro] AS [CAMPOFILTRO], [tablaBNG] AS [TABLA_BNG], [NombreCampoBNG] AS [NOMBRE_CAMPO_BNG], [EsCampoLlaveBNG] AS [ES_CAMPO_LLAVE_BNG],
+        [idPlantilla] AS [Id_Template], [oculto] AS [Oculto], [sololectura] AS [SoloLectura], [tabindex] AS [TABINDEX], [password] AS [Password],
+        [TablaPassword] AS [TABLAPASSW], [composite_ID] AS [ID_Datos], [webservice] AS [WebService], [duplicado] AS [Duplicado], [esCampoBase] AS [ESCAMPOBASE],
+        [relacional] AS [RELACIONADO], [nombre] AS [CLAVE], [documentacion] AS [DOCUMENTACION], [validacionEspecial] AS [VALIDACIONESP],
+        [funcionEspecial] AS [FUNCIONESP], [funcionAutomatica] AS [FUNCIONAUTO]
+    FROM [baseNG_ControlesEbook] WHERE [idPlantilla] = @id AND [cmdtype] IS NULL AND [letra] IS NULL ORDER BY [tabindex]
+GO
+CREATE PROCEDURE eb_getTemplateText @id INT, @tipo_sec VARCHAR(20) = NULL
+AS
+    SELECT [descripcion] AS [TEMPLATETEXT_DESC], [obligatorio] AS [Mandatory], [configuracion] AS [CONFIGURACION], [campo_padre] AS [CAMPOPADRE],
+        [campo_filtro] AS [CAMPOFILTRO], [tablaBNG] AS [TABLA_BNG], [NombreCampoBNG] AS [NOMBRE_CAMPO_BNG], [EsCampoLlaveBNG] AS [ES_CAMPO_LLAVE_BNG],
+        [idPlantilla] AS [Id_Template], [oculto] AS [Oculto], [sololectura] AS [SoloLectura], [tabindex] AS [TABINDEX], [validacion] AS [Validacion],
+        [composite_ID] AS [TABLEDATAID], [formula] AS [Formula], [OrdenCalculo] AS [ORDENCALCULO], [letra] AS [Letra], [esCampoBase] AS [ESCAMPOBASE],
+        [relacional] AS [RELACIONADO], [nombre] AS [CLAVE], [documentacion] AS [DOCUMENTACION], [validacionEspecial] AS [VALIDACIONESP],
+        [funcionEspecial] AS [FUNCIONESP], [funcionAutomatica] AS [FUNCIONAUTO], [LinkaVista] AS [LINKAVISTA], [DefValue]
+    FROM [baseNG_ControlesEbook] WHERE [idPlantilla] = @id AND [cmdtype] IS NULL AND [letra] IS NOT NULL ORDER BY [tabindex]
+GO
+-- Grid columns of a template (CLS_GridColumnBase)
+CREATE TABLE [TPLANTILLACAMPOS] (
+    [ID_DATOS] INT IDENTITY(1,1) PRIMARY KEY,
+    [ID] INT, [ID_PLANTILLA] INT, [DESCRIPCION] VARCHAR(50), [TIPO] VARCHAR(10), [CONFIGURACION] INT DEFAULT 0, [OBLIGATORIO] VARCHAR(1),
+    [LONGITUD] INT, [TABINDEX] INT, [ANCHO] INT, [NOMBRECOLUMNA] VARCHAR(50), [CAMPO_PADRE] VARCHAR(50), [CAMPO_FILTRO] VARCHAR(50),
+    [NOMBRE_CAMPO_BNG] VARCHAR(50), [ES_CAMPO_LLAVE_BNG] VARCHAR(2), [TABLA_BNG] INT, [OCULTO] VARCHAR(2), [ACTUALIZA_CHEK] VARCHAR(2),
+    [PASSWORD] VARCHAR(2), [TABLAPASSWORD] INT, [WS] VARCHAR(50), [DUPLICADO] VARCHAR(2), [MULTIPLE] VARCHAR(2), [SOLO_LECTURA] VARCHAR(2),
+    [RELACIONAL] VARCHAR(2), [NOMBRE] VARCHAR(50), [DOCUMENTACION] VARCHAR(200), [VALIDACION] VARCHAR(200), [FORMULA] VARCHAR(1000),
+    [LETRA] VARCHAR(2), [ORDEN_CALCULO] INT, [LINKTOBOOK] INT, [LINKTOVIEW] INT, [TOTALIZABLE] INT, [VALIDACION_ESPECIAL] VARCHAR(200),
+    [FUNCION_ESPECIAL] VARCHAR(200), [FUNCION_AUTOMATICA] VARCHAR(200), [DEFVALUE] VARCHAR(200), [HOURTYPE] INT, [ENVIRONMENTVARIABLE] INT,
+    [DISPLAYFORMAT] VARCHAR(50), [FUNCTIONINPARAMETERS] VARCHAR(200), [FUNCTIONOUTPARAMETERS] VARCHAR(200)
+)
+GO
+-- Field help: the help table (TAB_EST) chosen for a template's field
+CREATE TABLE [TEMPLATEFIELDHELP] (
+    [TEMPLATE_ID] INT NOT NULL,
+    [FIELD_NAME] VARCHAR(50) NOT NULL,
+    [HELP_TAB_ID] INT NOT NULL
+)
+GO
+CREATE PROCEDURE eb_saveHelpInfo @tabId INT, @templateCode INT, @fieldName VARCHAR(50)
+AS
+    DELETE FROM [TEMPLATEFIELDHELP] WHERE [TEMPLATE_ID] = @templateCode AND [FIELD_NAME] = @fieldName
+    INSERT INTO [TEMPLATEFIELDHELP] ([TEMPLATE_ID], [FIELD_NAME], [HELP_TAB_ID]) VALUES (@templateCode, @fieldName, @tabId)
+GO
+CREATE PROCEDURE eb_getHelpInfo @templateCode INT, @fieldName VARCHAR(50)
+AS
+    SELECT h.[HELP_TAB_ID], t.[Descrip] AS [HELP_DESC]
+    FROM [TEMPLATEFIELDHELP] h LEFT JOIN [TAB_EST] t ON t.[Tab_id] = h.[HELP_TAB_ID]
+    WHERE h.[TEMPLATE_ID] = @templateCode AND h.[FIELD_NAME] = @fieldName
+GO
+CREATE PROCEDURE eb_getHelpTableData @tabId INT, @maxRows INT
+AS
+    SELECT TOP (@maxRows) [TabNom] AS [HELP_TABLE_SOURCE], [Campo1] AS [HELP_SOURCE_FIELD] FROM [TAB_EST] WHERE [Tab_id] = @tabId
+GO
+-- Internal books: the fields each registers (by template id for BOOK_DOC, by block id for BOOK_DET), and the tables
+-- each stores its rows in (internal_tables2, by the book's DOCUMENTO id once the book is made).
+CREATE TABLE [INTERNAL_BOOK_BLOQUE] (
+    [COD_BLOQ] INT NOT NULL,
+    [NOMBRE_CAMPO] VARCHAR(150) NOT NULL,
+    [NOMBRE_CLAVE] VARCHAR(100),
+    [TIPO_DATO] VARCHAR(50),
+    [ESTADO] VARCHAR(10) DEFAULT 'ACTIVO'
+)
+GO
+CREATE TABLE [INTERNAL_BOOK_TABLES] (
+    [BOOK_NAME] VARCHAR(50) NOT NULL,
+    [SECTION] VARCHAR(20) NOT NULL,
+    [TABLE_NAME] VARCHAR(128) NOT NULL
+)
+GO
+CREATE VIEW [internal_tables2] AS
+    SELECT d.[CVE_DOC] AS [it2_it_id], t.[SECTION] AS [it2_section], t.[TABLE_NAME] AS [it2_value]
+    FROM [INTERNAL_BOOK_TABLES] t JOIN [DOCUMENTO] d ON d.[DESC_DOC] = t.[BOOK_NAME]
+GO
+-- Header tabs of the templates (book TemplatePages_Sist): one table holds the tabs and their state (MOD -4 = deleted).
+CREATE TABLE [TEMPLATEPAGES] (
+    [ID] INT IDENTITY(1,1) PRIMARY KEY,
+    [num_doc] INT,
+    [TemplateId] INT NOT NULL,
+    [PageName] VARCHAR(50) NOT NULL,
+    [PageDescription] VARCHAR(500),
+    [PageOrder] INT DEFAULT 0,
+    [AUTHOR_INPUT] VARCHAR(50),
+    [MOD] INT DEFAULT 0
+)
+GO
+INSERT INTO [INTERNAL_BOOK_TABLES] ([BOOK_NAME], [SECTION], [TABLE_NAME]) VALUES ('TemplatePages_Sist', 'enc_tablename', 'TEMPLATEPAGES')
+INSERT INTO [INTERNAL_BOOK_TABLES] ([BOOK_NAME], [SECTION], [TABLE_NAME]) VALUES ('TemplatePages_Sist', 'det_tablename', 'TEMPLATEPAGES')
+GO

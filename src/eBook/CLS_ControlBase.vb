@@ -761,32 +761,32 @@ Public Class CLS_ControlBase
                 Dim iBNG As String = Me.TipoCampo.Trim.ToUpper
 
                 Select Case iBNG
-                    Case "DATETIME", "INTEGER", "DECIMAL", "STRING"
+                    Case "DATETIME", "INTEGER", "DECIMAL", "STRING", "N", "D", "C"
 
                         Select Case Me.TipoCampo.Trim.ToUpper
-                            Case "INTEGER"
+                            Case "INTEGER", "N"
                                 cmdType = "1"
                             Case "DECIMAL"
                                 cmdType = "1"
-                            Case "STRING"
+                            Case "STRING", "C"
                                 cmdType = "1"
                             Case Else
-                                cmdType = "N"
+                                cmdType = "'N'"
                         End Select
 
-                        cmdText = "INSERT INTO [" & Nombre.Trim.Replace("]", "]]") & "_" & ID_Plantilla & "] "
+                        cmdText = "INSERT INTO baseNG_ControlesEbook "
                         cmdText &= "(ID, descripcion, cmdtype, configuracion, obligatorio, posX, posY, idLinkaCapitulo, longitud, tabindex, width, nombreColumna, campo_padre, campo_filtro, idPlantilla, NombreCampoBNG, EsCampoLlaveBNG, tablaBNG, oculto, ActualizaChecka, duplicado, multiple, sololectura, esCampoBase, relacional, nombre, documentacion, validacionEspecial, funcionEspecial, funcionAutomatica, DefValue, HourType, PAGEINDEX, multilinea, FieldIsEmail, EnvironmentVariable, DisplayFormat, FunctionInParameters, FunctionOutParameters) VALUES (" & ID_Plantilla & ",'" & sqlEscape(_descripcion) & "'," & cmdType & "," & Configuracion & ",'" & Obligatorio & "'," & _
                             IIf(Location.X < 0, 0, Location.X) & "," & _
                             IIf(Location.Y < 0, 0, Location.Y) & "," & "0," & Longitud & "," & TabIndex & "," & _
                             IIf(Me.TipoCampo.Trim.ToUpper = "DATETIME" OrElse Me.TipoCampo.Trim.ToUpper = "DECIMAL" OrElse Me.TipoCampo.Trim.ToUpper = "STRING", Width, 112) & ",'" & sqlEscape(_nombrecolumna) & "','" & sqlEscape(_campo_padre) & "'," & _
                             "'" & sqlEscape(_campo_filtro) & "'," & ID_Plantilla & ",'" & sqlEscape(_nombre_campo_bng) & "','" & _es_campo_llave_bng & "'," & Tabla_BNG & ",'" & _oculto & "','" & _actualizachecka & "'," & _
                             "'" & sqlEscape(_duplicado) & "','" & sqlEscape(Multiple) & "','" & sqlEscape(SoloLectura) & "','" & sqlEscape(_esCampoBase) & "','" & sqlEscape(_relacional) & "','" & sqlEscape(_nombre) & "'," & _
-                            "'" & sqlEscape(_documentacion) & "','" & sqlEscape(_validacion_especial) & "','" & sqlEscape(_funcion_especial) & "','" & sqlEscape(_funcion_automatica) & "','" & sqlEscape(_defvalue) & "'," & IIf(HourType, 1, 0) & "," & PAGEINDEX & "," & IIf(Multilinea, "1", "N") & "," & FieldIsEmail & "," & sqlEscape(EnvironmentVariable) & ",'" & sqlEscape(DisplayFormat) & "','" & sqlEscape(FunctionInParameters) & "','" & sqlEscape(FunctionOutParameters) & "')"
+                            "'" & sqlEscape(_documentacion) & "','" & sqlEscape(_validacion_especial) & "','" & sqlEscape(_funcion_especial) & "','" & sqlEscape(_funcion_automatica) & "','" & sqlEscape(_defvalue) & "'," & IIf(HourType, 1, 0) & "," & PAGEINDEX & "," & IIf(Multilinea, "1", "'N'") & "," & FieldIsEmail & "," & sqlEscape(EnvironmentVariable) & ",'" & sqlEscape(DisplayFormat) & "','" & sqlEscape(FunctionInParameters) & "','" & sqlEscape(FunctionOutParameters) & "')"
 
                         cmdText = cmdText & "; SELECT SCOPE_IDENTITY()"
 
                     Case "DATAFIELD"
-                        cmdText = "INSERT INTO [" & Nombre.Trim.Replace("]", "]]") & "_" & ID_Plantilla & "] "
+                        cmdText = "INSERT INTO baseNG_ControlesEbook "
                         cmdText &= "(ID, descripcion, configuracion, obligatorio, posX, posY, idLinkaCapitulo, tabindex, nombreColumna, campo_padre, campo_filtro, idPlantilla, NombreCampoBNG, EsCampoLlaveBNG, tablaBNG, password, oculto, ActualizaChecka, TablaPassword, webservice, duplicado, sololectura, esCampoBase, relacional, nombre, documentacion, validacionEspecial, funcionEspecial, funcionAutomatica, DefValue, PAGEINDEX, EnvironmentVariable, DisplayFormat, FunctionInParameters, FunctionOutParameters) VALUES (" & ID_Plantilla & ",'" & sqlEscape(_descripcion) & "'," & Configuracion & ",'" & Obligatorio & "'," & _
                             IIf(Location.X < 0, 0, Location.X) & "," & _
                             IIf(Location.Y < 0, 0, Location.Y) & "," & "0," & TabIndex & "," & _
@@ -796,7 +796,7 @@ Public Class CLS_ControlBase
                         cmdText = cmdText & "; SELECT SCOPE_IDENTITY()"
                     Case "FORMULAE"
                         If _letra.Trim <> String.Empty AndAlso Char.IsLetter(_letra(0)) Then
-                            cmdText = "INSERT INTO [" & Nombre.Trim.Replace("]", "]]") & "_" & ID_Plantilla & "] "
+                            cmdText = "INSERT INTO baseNG_ControlesEbook "
                             cmdText &= "(ID, descripcion, obligatorio, configuracion, posX, posY, idLinkaCapitulo, tabindex, width, nombreColumna, validacion, campo_padre, campo_filtro, idPlantilla, NombreCampoBNG, EsCampoLlaveBNG, tablaBNG, oculto, ActualizaChecka, formula, letra, OrdenCalculo, duplicado, sololectura, esCampoBase, relacional, nombre, documentacion, validacionEspecial, funcionEspecial, funcionAutomatica, LinkToBook, LinkaVista, DefValue, PAGEINDEX, EnvironmentVariable, DisplayFormat, FunctionInParameters, FunctionOutParameters) VALUES (" & ID_Plantilla & ",'" & sqlEscape(_descripcion) & "','" & Obligatorio & "'," & Configuracion & "," & _
                                 IIf(Location.X < 0, 0, Location.X) & "," & _
                                 IIf(Location.Y < 0, 0, Location.Y) & ",0," & TabIndex & "," & Width & ",'" & sqlEscape(_nombrecolumna) & "','" & sqlEscape(_validacion) & "','" & sqlEscape(_campo_padre) & "','" & sqlEscape(_campo_filtro) & "'," & ID_Plantilla & ",'" & sqlEscape(_nombre_campo_bng) & "','" & sqlEscape(_es_campo_llave_bng) & "'," & Tabla_BNG & ",'" & _oculto & "','" & _actualizachecka & "','" & sqlEscape(_formula) & "'," & _
@@ -866,7 +866,7 @@ Public Class CLS_ControlBase
                                                                            "', DefValue = '" & sqlEscape(DefValue.Trim) & _
                                                                            "', HourType = " & IIf(HourType, 1, 0) & _
                                                                            ", PAGEINDEX = " & PAGEINDEX & _
-                                                                           ", multilinea = " & IIf(Multilinea, "1", "N") & _
+                                                                           ", multilinea = " & IIf(Multilinea, "1", "'N'") & _
                                                                            ", FieldIsEmail = " & FieldIsEmail & _
                                                                            ", EnvironmentVariable = " & EnvironmentVariable & _
                                                                            ", DisplayFormat = '" & sqlEscape(DisplayFormat) & _
@@ -889,7 +889,7 @@ Public Class CLS_ControlBase
                                                                            "', funcionEspecial = '" & sqlEscape(FuncionEspecial) & _
                                                                            "', funcionAutomatica = '" & sqlEscape(FuncionAutomatica) & _
                                                                            "', HourType = " & IIf(HourType, 1, 0) & _
-                                                                           ", multilinea = " & IIf(Multilinea, "1", "N") & _
+                                                                           ", multilinea = " & IIf(Multilinea, "1", "'N'") & _
                                                                            ", FieldIsEmail = " & FieldIsEmail & _
                                                                            ", FunctionInParameters = '" & sqlEscape(FunctionInParameters) & "'" & _
                                                                            ", FunctionOutParameters = '" & sqlEscape(FunctionOutParameters) & "'" & _

@@ -534,7 +534,7 @@ Namespace eBook
                                 "CAMPO_PADRE,CAMPO_FILTRO,ID_PLANTILLA,NOMBRE_CAMPO_BNG,ES_CAMPO_LLAVE_BNG,TABLA_BNG,OCULTO,ACTUALIZA_CHEK,DUPLICADO, " &
                                 "MULTIPLE,SOLO_LECTURA,RELACIONAL,NOMBRE,DOCUMENTACION,VALIDACION_ESPECIAL,FUNCION_ESPECIAL,FUNCION_AUTOMATICA, " &
                                 "DEFVALUE,HOURTYPE,ENVIRONMENTVARIABLE,DISPLAYFORMAT,FUNCTIONINPARAMETERS,FUNCTIONOUTPARAMETERS) VALUES (" &
-                                _ID_Plantilla & ",'" & sqlEscape(_Descripcion) & "'," & campo & "," & _Configuracion & ",'" & sqlEscape(_Obligatorio) & "'," &
+                                _ID_Plantilla & ",'" & sqlEscape(_Descripcion) & "','" & campo & "'," & _Configuracion & ",'" & sqlEscape(_Obligatorio) & "'," &
                                 _Longitud & "," & TabIndex & "," &
                                 IIf(_TipoCampo.Trim.ToUpper = "TEXTO" OrElse _TipoCampo.Trim.ToUpper = "LOOKUP" OrElse _TipoCampo.Trim.ToUpper = "LINK", Width, 112) &
                                 ",'" & sqlEscape(_NombreColumna) & "','" & sqlEscape(_Campo_Padre) & "'," & "'" & sqlEscape(_Campo_Filtro) & "'," &

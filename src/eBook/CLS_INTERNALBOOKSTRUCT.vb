@@ -50,8 +50,6 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
     Public Sub createInternalBook(ByVal BookName As String)
         Dim sqlINSERT As String
         Dim bookBlock As CLS_BLOQUE, idbloque As Integer, id_Documento As Integer
-        Dim sqlREALIZADO = String.Empty
-        Dim sqlJurisprudencia = String.Empty
         Try
             If Not PROCNASA.[GLOBAL].CONFIG Is Nothing AndAlso PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK <> String.Empty Then
                 'Creamos objeto plantila
@@ -75,14 +73,9 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                 End If
                 ' The template id is what each field control receives as ID_Plantilla.
                 updateInternalBook(BookName, id_Documento, idbloque)
-                sqlREALIZADO = getSql_CAMPOS(BookName, "BOOK_DOC")
-                sqlJurisprudencia = getSql_CAMPOS(BookName, "BOOK_DET")
-                ' The comma and field list are appended only when the list is non-empty, so an
-                ' empty structure leaves only the block's own columns. Table names carry the block
-                ' id, so block 12 gives INTERNAL_BOOK_DOC_12.
-                sqlINSERT = "INSERT INTO INTERNAL_BOOK_DOC_" & idbloque & " (" & bookBlock.sqlCamposENC & IIf(sqlREALIZADO.Trim() <> String.Empty, "," & sqlREALIZADO, String.Empty) & ")" & " VALUES ()"
-                sqlINSERT &= vbCrLf & vbTab & "INSERT INTO INTERNAL_BOOK_DET_" & idbloque & " (" & bookBlock.sqlCamposDET & IIf(sqlJurisprudencia.Trim() <> String.Empty, "," & sqlJurisprudencia, String.Empty) & ")" & " VALUES ()"
-                sqlINSERT = sqlINSERT & vbCrLf & vbTab & "CREATE TABLE INTERNAL_BOOK_DOC_" & id_Documento & "," & idbloque & " (" & vbCrLf & vbTab & "NOMBRE_CAMPO VARCHAR(150), NOMBRE_CLAVE VARCHAR(50), VALOR_CAMPO SQL_VARIANT)" & vbCrLf & vbTab & "CREATE TABLE INTERNAL_BOOK_DET_" & idbloque & " (REGISTRO_DET" & idbloque & ", NOMBRE_CAMPO VARCHAR(255), VALOR_CAMPO SQL_VARIANT)"
+                ' Table names carry the block id, so block 12 gives INTERNAL_BOOK_DOC_12. A new
+                ' book's tables start empty.
+                sqlINSERT = "CREATE TABLE INTERNAL_BOOK_DOC_" & idbloque & " (" & vbCrLf & vbTab & "NOMBRE_CAMPO VARCHAR(150), NOMBRE_CLAVE VARCHAR(50), VALOR_CAMPO SQL_VARIANT)" & vbCrLf & vbTab & "CREATE TABLE INTERNAL_BOOK_DET_" & idbloque & " (REGISTRO_DET" & idbloque & " INT, NOMBRE_CAMPO VARCHAR(255), VALOR_CAMPO SQL_VARIANT)"
                 ' Every statement goes in a single call, separated by line breaks. If this throws,
                 ' the template and block rows inserted above stay in place, because this method
                 ' does not remove them.
@@ -292,34 +285,6 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
     End Function
 
     ''' <summary>
-    ''' Returns a flat list of name, type, value triples joined by commas. For example,
-    ''' "ID_TIPO_DOC,text,,ID_REALIZADO,int,..." shows the double comma that an empty value leaves.
-    ''' The result is empty when there are no rows or an error occurs.
-    ''' </summary>
-    Private Function getSql_CAMPOS(ByVal a As String, ByVal b As String) As String
-        Dim result As String = String.Empty
-        Dim camposDT As DataTable
-        Dim filCampos As DataRow
-        Dim sqlCAMPOS As String = String.Empty
-        Try
-            camposDT = getEstructura(a, b)
-            If Not camposDT Is Nothing AndAlso camposDT.Rows.Count > 0 Then
-                For Each filCampos In camposDT.Rows
-                    If filCampos("NOMBRE_CAMPO").ToString().Trim() = String.Empty Then Continue For
-                    If filCampos("TIPO_VARIABLE").ToString().Trim() <> String.Empty Then
-                        ' Only the first triple is written without a leading comma.
-                        result &= IIf(result.Trim() = String.Empty, filCampos("NOMBRE_CAMPO").ToString().Trim() & "," & filCampos("TIPO_VARIABLE").ToString().Trim() & "," & filCampos("VALOR_CAMPO").ToString().Trim(), "," & filCampos("NOMBRE_CAMPO").ToString().Trim() & "," & filCampos("TIPO_VARIABLE").ToString().Trim() & "," & filCampos("VALOR_CAMPO").ToString().Trim())
-                    End If
-                Next
-            End If
-            sqlCAMPOS = result
-        Catch ex As Exception
-            MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        End Try
-        Return sqlCAMPOS
-    End Function
-
-    ''' <summary>
     ''' Single quotes in the name are doubled so the name stays inside the SQL literal. The result
     ''' is the Integer default 0 whenever the Else branch or the Catch runs.
     ''' </summary>
@@ -367,11 +332,11 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                             ' A field counts as existing when any active row for this key has the
                             ' same name.
                             If filEst("TIPO_VARIABLE").ToString().Trim() <> String.Empty AndAlso internalBookBloquesDT.Select("NOMBRE_CAMPO = '" & filEst("NOMBRE_CAMPO").ToString().Trim() & "'", String.Empty, DataViewRowState.CurrentRows).Length = 0 Then
-                                nuevosCampos &= IIf(nuevosCampos.Trim() = String.Empty, filEst("NOMBRE_CAMPO").ToString().Trim() & "," & filEst("TIPO_VARIABLE").ToString().Trim() & "," & filEst("VALOR_CAMPO").ToString().Trim(), "," & filEst("NOMBRE_CAMPO").ToString().Trim() & "," & filEst("TIPO_VARIABLE").ToString().Trim() & "," & filEst("VALOR_CAMPO").ToString().Trim())
+                                nuevosCampos &= IIf(nuevosCampos.Trim() = String.Empty, "", ",") & "(" & codeDoc & ",'" & filEst("NOMBRE_CAMPO").ToString().Trim() & "','" & filEst("VALOR_CAMPO").ToString().Trim() & "','" & filEst("TIPO_VARIABLE").ToString().Trim() & "')"
                             End If
                         Next
                         If nuevosCampos.Trim <> String.Empty Then
-                            SqlHelper.ExecuteNonQuery("INSERT INTO INTERNAL_BOOK_BLOQUE (COD_BLOQ, NOMBRE_CAMPO, NOMBRE_CLAVE, TIPO_DATO) VALUES (" & codeDoc & ", '" & nuevosCampos & "')", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                            SqlHelper.ExecuteNonQuery("INSERT INTO INTERNAL_BOOK_BLOQUE (COD_BLOQ, NOMBRE_CAMPO, NOMBRE_CLAVE, TIPO_DATO) VALUES " & nuevosCampos, PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
                         End If
                     End If
                     ' Clears the list so the detail insert does not repeat the consolidated
@@ -384,11 +349,11 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                         If Not internalBookDetallesDT Is Nothing Then
                             For Each filEst In estructuraDT.Rows
                                 If filEst("NOMBRE_CAMPO").ToString().Trim() <> String.Empty AndAlso filEst("TIPO_VARIABLE").ToString().Trim() <> String.Empty AndAlso internalBookDetallesDT.Select("NOMBRE_CAMPO = '" & filEst("NOMBRE_CAMPO").ToString().Trim() & "'", String.Empty, DataViewRowState.CurrentRows).Length = 0 Then
-                                    nuevosCampos &= IIf(nuevosCampos.Trim = String.Empty, filEst("NOMBRE_CAMPO").ToString().Trim() & "," & filEst("TIPO_VARIABLE").ToString().Trim() & "," & filEst("VALOR_CAMPO").ToString().Trim(), "," & filEst("NOMBRE_CAMPO").ToString().Trim() & "," & filEst("TIPO_VARIABLE").ToString().Trim() & "," & filEst("VALOR_CAMPO").ToString().Trim())
+                                    nuevosCampos &= IIf(nuevosCampos.Trim = String.Empty, "", ",") & "(" & blockType & ",'" & filEst("NOMBRE_CAMPO").ToString().Trim() & "','" & filEst("VALOR_CAMPO").ToString().Trim() & "','" & filEst("TIPO_VARIABLE").ToString().Trim() & "')"
                                 End If
                             Next
                             If nuevosCampos.Trim <> String.Empty Then
-                                SqlHelper.ExecuteNonQuery("INSERT INTO INTERNAL_BOOK_BLOQUE (COD_BLOQ, NOMBRE_CAMPO, NOMBRE_CLAVE, TIPO_DATO) VALUES (" & blockType & ", '" & nuevosCampos & "')", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                                SqlHelper.ExecuteNonQuery("INSERT INTO INTERNAL_BOOK_BLOQUE (COD_BLOQ, NOMBRE_CAMPO, NOMBRE_CLAVE, TIPO_DATO) VALUES " & nuevosCampos, PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
                             End If
                         End If
                     End If

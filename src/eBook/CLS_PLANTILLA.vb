@@ -96,9 +96,9 @@ Public Class CLS_PLANTILLA
             Else
                 _result = Update()
             End If
-            ' A result of 0 also passes this check. Update normally returns 0, so the pages are
-            ' still saved after an update.
-            If _result >= 0 Then
+            ' Update normally returns 0, so the pages are saved whenever the template has an id;
+            ' after a failed insert it has none and they are not saved.
+            If Me.CVE_DOC > 0 Then
                 ' This reads the backing field, not TEMPLATEPAGESCOLLECTION, so pages that were
                 ' never loaded or assigned are not saved. Reading the property here would query
                 ' the database instead.

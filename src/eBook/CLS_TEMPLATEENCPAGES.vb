@@ -145,11 +145,13 @@ Namespace eBook
         ''' <returns>De ser satisfactorio retorna cero, de lo contrario retorna un valor distinto de cero</returns>
         Function save() As Integer
             Try
-                ' A PAGEID of 0 marks a tab that was never stored. A new tab returns the identity
-                ' from insert. An existing one returns update's result, which is 0 when the batch
-                ' runs. Every failure path ends without Return and also yields 0.
+                ' A PAGEID of 0 marks a tab that was never stored. A new tab keeps and returns the
+                ' identity from insert, so saving it again updates it. An existing one returns
+                ' update's result, which is 0 when the batch runs. Every failure path ends without
+                ' Return and also yields 0.
                 If PAGEID = 0 Then
-                    Return insert()
+                    PAGEID = insert()
+                    Return PAGEID
                 End If
                 Return update()
             Catch ex As Exception
