@@ -97,3 +97,43 @@ CREATE TABLE [BOOK_MISSION_LINK] (
     [ESTATUS] CHAR(1) DEFAULT 'A'
 )
 GO
+
+-- Template filters (CLS_TEMPLATEFILTERS): header and detail rows of the internal book
+-- TemplateFilters_Sist, whose table names internal_tables2 gives. rtfd_ask is compared with 1 (an int).
+CREATE TABLE [TemplateFilters_Enc] (
+    [rtf_id] INT IDENTITY(1,1) PRIMARY KEY,
+    [rtf_dateupd] DATETIME,
+    [rtf_user] VARCHAR(50),
+    [tpl_id] INT,
+    [rtf_filter] VARCHAR(4000),
+    [rtf_querydesc] VARCHAR(1000),
+    [rtf_modified_query] BIT DEFAULT 0,
+    [rtf_deleted] BIT NOT NULL DEFAULT 0
+)
+GO
+CREATE TABLE [TemplateFilters_Det] (
+    [rtfd_id] INT IDENTITY(1,1) PRIMARY KEY,
+    [rtf_id] INT NOT NULL,
+    [rtf_dateupd] DATETIME,
+    [rtf_user] VARCHAR(50),
+    [rtfd_name] VARCHAR(150),
+    [rtfd_concat] VARCHAR(3),
+    [rtfd_descfield] VARCHAR(150),
+    [rtfd_field] VARCHAR(128),
+    [rtfd_typefield] VARCHAR(50),
+    [rtfd_typesec] VARCHAR(10),
+    [rtfd_operator] VARCHAR(20),
+    [rtfd_value] VARCHAR(1000),
+    [rtfd_ask] INT DEFAULT 0,
+    [rtfd_deleted] BIT NOT NULL DEFAULT 0
+)
+GO
+-- The internal book itself (its tables come with the templates' internal books).
+IF OBJECT_ID('DOCUMENTO') IS NOT NULL AND OBJECT_ID('internal_tables2') IS NOT NULL
+BEGIN
+    INSERT INTO [DOCUMENTO] ([DESC_DOC], [ESTADO]) VALUES ('TemplateFilters_Sist', 'ACTIVO')
+    INSERT INTO [internal_tables2] ([it2_it_id], [it2_section], [it2_value])
+        SELECT [CVE_DOC], 'enc_tablename', 'TemplateFilters_Enc' FROM [DOCUMENTO] WHERE [DESC_DOC] = 'TemplateFilters_Sist'
+        UNION ALL SELECT [CVE_DOC], 'det_tablename', 'TemplateFilters_Det' FROM [DOCUMENTO] WHERE [DESC_DOC] = 'TemplateFilters_Sist'
+END
+GO

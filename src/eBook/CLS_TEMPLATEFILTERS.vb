@@ -91,7 +91,8 @@ Public Class CLS_TEMPLATEFILTERS
             If _FILTERID > 0 Then
                 Return update()
             Else
-                Return insert()
+                _FILTERID = insert()
+                Return _FILTERID
             End If
 
         Catch ex As Exception
@@ -139,11 +140,11 @@ Public Class CLS_TEMPLATEFILTERS
                                      _TEMPLATEID & ",'" &
                                      Funciones.sqlEscape(Mid(_FILTERSELECTION, 1, 4000)) & "','" &
                                      Funciones.sqlEscape(Mid(_FILTERDESCRIPTION, 1, 1000)) & "'," &
-                                     IIf(_MODIFIEDQUERY = True, "1", "0") & ")" & "; " & "select @@identity" & "; "
+                                     IIf(_MODIFIEDQUERY = True, "1", "0") & ")" & "; " & "declare @rtf_id int; set @rtf_id = @@identity; select @rtf_id" & "; "
 
                                 For Each f As CTRL_FILTRO In _FILTERCOLLECTION
                                     If f IsNot Nothing Then
-                                        q &= "insert into " & detTableName & " (rtf_dateupd,rtf_user,rtfd_name,rtfd_concat,rtfd_descfield,rtfd_field,rtfd_typefield,rtfd_typesec,rtfd_operator,rtfd_value,rtfd_ask) values(getdate(),'" &
+                                        q &= "insert into " & detTableName & " (rtf_id,rtf_dateupd,rtf_user,rtfd_name,rtfd_concat,rtfd_descfield,rtfd_field,rtfd_typefield,rtfd_typesec,rtfd_operator,rtfd_value,rtfd_ask) values(@rtf_id,getdate(),'" &
                                              Funciones.sqlEscape(userLogin) & "','" &
                                              Funciones.sqlEscape(f.NombreFiltro) & "','" &
                                              Funciones.sqlEscape(f.cboConcatena.Text.ToUpper) & "','" &
@@ -159,7 +160,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                                 q += "select @@identity"
                                 q += ";"
-                                q = "begin transaction; " & q & " end;"
+                                q = "begin transaction; " & q & " commit;"
 
                                 nResult = ExecuteScalar(q, [GLOBAL].CONFIG.CONN_STRING_BOOK)
 
@@ -220,12 +221,10 @@ Public Class CLS_TEMPLATEFILTERS
 
                             If encTableName.Trim <> String.Empty AndAlso detTableName.Trim <> String.Empty Then
 
-                                q = "Delete From " & encTableName & " where rtf_id = " & _FILTERID & ";"
-
-                                q &= "update " & encTableName & " set rtf_user = '" &
+                                q = "update " & encTableName & " set rtf_user = '" &
                                      Funciones.sqlEscape(userLogin) & "', rtf_dateupd = getdate(), rtf_filter = '" &
                                      Funciones.sqlEscape(Mid(_FILTERSELECTION, 1, 4000)) & "', rtf_modified_query = " &
-                                     IIf(_MODIFIEDQUERY = True, "1", "0") & " where rtf_id = " & _FILTERID & "" & "; " & " select @@identity" & "; "
+                                     IIf(_MODIFIEDQUERY = True, "1", "0") & " where rtf_id = " & _FILTERID & "" & "; " & " select " & _FILTERID & "; "
 
                                 q += "delete from " & detTableName & " where rtf_id = " & _FILTERID & ";"
 
@@ -248,7 +247,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                                 q += "select @@identity;"
 
-                                q = "begin transaction; " & q & " end;"
+                                q = "begin transaction; " & q & " commit;"
 
                                 nResult = ExecuteScalar(q, [GLOBAL].CONFIG.CONN_STRING_BOOK)
 
@@ -433,7 +432,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                 If encTableName IsNot Nothing AndAlso encTableName.Trim <> String.Empty Then
 
-                    dt = ExecuteDatatable("select * from " & encTableName & " order by rtf_id asc", [GLOBAL].CONFIG.CONN_STRING_BOOK)
+                    dt = ExecuteDatatable("select * from " & encTableName & " where rtf_deleted = 0 order by rtf_id asc", [GLOBAL].CONFIG.CONN_STRING_BOOK)
 
                 Else
                     MessageBox.Show("No ha sido posible determinar la tabla encabezado del libro de plantillas.")
@@ -463,7 +462,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                 If encTableName IsNot Nothing AndAlso encTableName.Trim <> String.Empty Then
 
-                    dt = ExecuteDatatable("select * from " & encTableName & " where tpl_id = " & template_id & " or tpl_id = " & template_id & "  order by rtf_id asc", [GLOBAL].CONFIG.CONN_STRING_BOOK)
+                    dt = ExecuteDatatable("select * from " & encTableName & " where tpl_id = " & template_id & " and rtf_deleted = 0  order by rtf_id asc", [GLOBAL].CONFIG.CONN_STRING_BOOK)
 
                 Else
                     MessageBox.Show("No ha sido posible determinar la tabla encabezado del libro de plantillas.")
@@ -513,7 +512,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                             q = "update " & encTableName & " set rtf_user = '" & Funciones.sqlEscape(userLogin) & "', rtf_deleted = 1, rtf_dateupd = getdate() where rtf_id =  " & num_doc & "; update " & detTableName & " set rtfd_deleted = 1 , rtf_dateupd = getdate() where  rtf_id  =  " & num_doc & "; "
 
-                            q = "begin transaction; " & q & " end; "
+                            q = "begin transaction; " & q & " commit; "
 
                             nResult = ExecuteNonQuery(q, [GLOBAL].CONFIG.CONN_STRING_BOOK)
 
@@ -659,7 +658,7 @@ Public Class CLS_TEMPLATEFILTERS
 
             If dtEnc IsNot Nothing AndAlso dtEnc.Rows.Count > 0 AndAlso dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
 
-                Dim rows() As DataRow = dt.Select("1=1", String.Empty, DataViewRowState.CurrentRows)
+                Dim rows() As DataRow = dt.Select("rtfd_ask = 1", String.Empty, DataViewRowState.CurrentRows)
 
                 If rows.Length > 0 Then
 
@@ -819,7 +818,7 @@ Public Class CLS_TEMPLATEFILTERS
                         Next
                     End If
                 End If
-                Dim rows() As DataRow = dt.Select("1=1", String.Empty, DataViewRowState.CurrentRows)
+                Dim rows() As DataRow = dt.Select("rtfd_ask = 1", String.Empty, DataViewRowState.CurrentRows)
 
                 If rows.Length > 0 Then
 

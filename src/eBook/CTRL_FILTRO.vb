@@ -62,6 +62,7 @@ Public Class CTRL_FILTRO
         mIndex = index
         Size = New Size(705, 38)
         txtCampo.Text = descCampo
+        Controls.AddRange({txtCampo, cboConcatena, cboOperador, txtFiltro, dtpFiltro, EnvironmentVariablesComboBoxEdit, chkPreguntar, btnCerrar})
         cboConcatena.Items.AddRange({"AND", "OR"})
         cboConcatena.SelectedIndex = 0
         Dim operadores As New DataTable
@@ -72,12 +73,12 @@ Public Class CTRL_FILTRO
         Next
         cboOperador.DisplayMember = "Descripcion"
         cboOperador.ValueMember = "Operador"
+        ' Bound once the combo sits in this control, which gives it the binding context that fills its items.
         cboOperador.DataSource = operadores
         EnvironmentVariablesComboBoxEdit.Items.AddRange([Enum].GetNames(GetType(CLS_EnvironmentVariables.eVariable)))
         Dim esFecha As Boolean = tipo.Trim.ToUpper = cte_enumTipoDato.fecha
         dtpFiltro.Visible = esFecha
         txtFiltro.Visible = Not esFecha
-        Controls.AddRange({txtCampo, cboConcatena, cboOperador, txtFiltro, dtpFiltro, EnvironmentVariablesComboBoxEdit, chkPreguntar, btnCerrar})
         If panel IsNot Nothing Then
             Location = New Point(margen, index * Height)
             panel.Controls.Add(Me)

@@ -1,0 +1,67 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook
+
+<Collection("db")>
+Public Class FiltersTests
+    Private ReadOnly db As DatabaseFixture
+
+    Public Sub New(fixture As DatabaseFixture)
+        db = fixture
+        ' DOCUMENTO and internal_tables2 come with the templates' internal books; made here only while they are missing.
+        db.Query("IF OBJECT_ID('DOCUMENTO') IS NULL BEGIN CREATE TABLE DOCUMENTO (CVE_DOC INT IDENTITY(1,1) PRIMARY KEY, DESC_DOC VARCHAR(100), ESTADO VARCHAR(10)) " &
+                 "CREATE TABLE internal_tables2 (it2_it_id INT, it2_section VARCHAR(50), it2_value VARCHAR(128)) END")
+        db.Query("IF NOT EXISTS (SELECT 1 FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist') BEGIN " &
+                 "INSERT INTO DOCUMENTO (DESC_DOC, ESTADO) VALUES ('TemplateFilters_Sist', 'ACTIVO') " &
+                 "INSERT INTO internal_tables2 (it2_it_id, it2_section, it2_value) SELECT CVE_DOC, 'enc_tablename', 'TemplateFilters_Enc' FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist' " &
+                 "INSERT INTO internal_tables2 (it2_it_id, it2_section, it2_value) SELECT CVE_DOC, 'det_tablename', 'TemplateFilters_Det' FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist' END")
+    End Sub
+
+    ''' <summary>One filter row as the filter editor builds it in its panel.</summary>
+    Private Shared Function Row(panel As Panel, field As String, type As String, op As String, value As Object, ask As Boolean, Optional concat As String = "AND") As CTRL_FILTRO
+        Dim f As New CTRL_FILTRO(panel, field, field.ToLower, "1", type, 0, panel.Controls.Count)
+        f.cboConcatena.SelectedIndex = f.cboConcatena.FindString(concat)
+        f.cboOperador.SelectedValue = op
+        If TypeOf value Is Date Then f.dtpFiltro.Value = value Else f.txtFiltro.Text = value
+        f.chkPreguntar.Checked = ask
+        Return f
+    End Function
+
+    Private Function Save(templateId As Integer, selection As String, modified As Boolean, ParamArray rows As Object()()) As Integer
+        Dim panel As New Panel
+        Dim f As New CLS_TEMPLATEFILTERS With {.TEMPLATEID = templateId, .FILTERSELECTION = selection, .FILTERDESCRIPTION = "filtro " & templateId, .MODIFIEDQUERY = modified,
+            .FILTERCOLLECTION = rows.Select(Function(r) Row(panel, r(0), r(1), r(2), r(3), r(4), If(r.Length > 5, r(5), "AND"))).ToArray()}
+        Assert.Empty(Dialogs.Answering(Sub() f.save()))
+        Return f.FILTERID
+    End Function
+
+    <Fact>
+    Public Sub SaveUpdateLoadListAndDeleteAFilter()
+        Dim panel As New Panel
+        Dim f As New CLS_TEMPLATEFILTERS With {.TEMPLATEID = 41, .FILTERSELECTION = "NOMBRE = @NOMBRE_0", .FILTERDESCRIPTION = "Clientes",
+            .FILTERCOLLECTION = {Row(panel, "NOMBRE", "System.String", "=", "Ana", True), Row(panel, "ALTA", "System.DateTime", ">=", #2/1/2024#, False, "OR")}}
+        Dim first = 0, second = 0
+        Dim loaded As CLS_TEMPLATEFILTERS = Nothing
+        Assert.Equal("", String.Join("~", Dialogs.Answering(Sub()
+                                           first = f.save()
+                                           f.FILTERSELECTION = "NOMBRE LIKE @NOMBRE_0"
+                                           f.FILTERCOLLECTION(0).txtFiltro.Text = "An%"
+                                           second = f.save()
+                                           loaded = New CLS_TEMPLATEFILTERS(first)
+                                       End Sub)))
+        Assert.True(first > 0)
+        Assert.Equal({first, first}, {f.FILTERID, second})
+        Assert.Equal(1, db.Query("SELECT COUNT(*) FROM TemplateFilters_Enc WHERE tpl_id = 41").Rows(0)(0))
+        Assert.Equal({"NOMBRE|AND|=|An%|1|@NOMBRE_0", "ALTA|OR|>=|" & #2/1/2024#.ToShortDateString & "|0|@ALTA_1"},
+                     db.Query("SELECT * FROM TemplateFilters_Det WHERE rtf_id = " & first & " ORDER BY rtfd_id").Rows.Cast(Of DataRow).
+                        Select(Function(r) String.Join("|", r("rtfd_field"), r("rtfd_concat"), r("rtfd_operator"), r("rtfd_value"), r("rtfd_ask"), r("rtfd_name"))).ToArray())
+        Assert.Equal({41.ToString, "NOMBRE LIKE @NOMBRE_0", "Clientes"}, {loaded.TEMPLATEID.ToString, loaded.FILTERSELECTION, loaded.FILTERDESCRIPTION})
+        Assert.Equal({"NOMBRE|nombre|AND|=|An%|True", "ALTA|alta|OR|>=|" & #2/1/2024#.ToShortDateString & "|False"},
+                     loaded.FILTERCOLLECTION.Select(Function(c) String.Join("|", c.nomCampo, c.descCampos, c.cboConcatena.Text, c.cboOperador.SelectedValue,
+                        If(c.dtpFiltro.Visible, c.dtpFiltro.Value.ToShortDateString, c.txtFiltro.Text), c.chkPreguntar.Checked)).ToArray())
+        Assert.Equal({first}, CLS_TEMPLATEFILTERS.getAllFilters(41).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("rtf_id"))).ToArray())
+
+        Assert.Empty(Dialogs.Answering(Sub() CLS_TEMPLATEFILTERS.deletelogic(first)))
+        Assert.Equal(0, CLS_TEMPLATEFILTERS.getAllFilters(41).Rows.Count)
+        Assert.DoesNotContain(first, CLS_TEMPLATEFILTERS.getAllFilters().Rows.Cast(Of DataRow).Select(Function(r) CInt(r("rtf_id"))))
+        Assert.Equal(2, db.Query("SELECT COUNT(*) FROM TemplateFilters_Det WHERE rtfd_deleted = 1 AND rtf_id = " & first).Rows(0)(0))
+    End Sub
+End Class
