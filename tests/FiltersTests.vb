@@ -1,3 +1,4 @@
+Imports LORVAVEX.MINETRA.CoreFoundation
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook
 
 <Collection("db")>
@@ -63,5 +64,77 @@ Public Class FiltersTests
         Assert.Equal(0, CLS_TEMPLATEFILTERS.getAllFilters(41).Rows.Count)
         Assert.DoesNotContain(first, CLS_TEMPLATEFILTERS.getAllFilters().Rows.Cast(Of DataRow).Select(Function(r) CInt(r("rtf_id"))))
         Assert.Equal(2, db.Query("SELECT COUNT(*) FROM TemplateFilters_Det WHERE rtfd_deleted = 1 AND rtf_id = " & first).Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub AsksTheMarkedRowsAndBuildsTheWhere()
+        Dim id = Save(42, "x", False, {"NOMBRE", "System.String", "=", "", True}, {"EDAD", "System.Int16", "BETWEEN", "", True},
+                      {"ALTA", "System.DateTime", ">=", Today, True}, {"ESTADO", "System.String", "=", "A", False, "OR"})
+        Dim seen As String = Nothing
+        Dim where As String = Nothing
+        Assert.Empty(Dialogs.Answering(Sub() where = CLS_TEMPLATEFILTERS.getTemplateFilterString(id),
+            Sub(form)
+                Dim rows = Dialogs.Find(Of Panel)(form, "pnlPanel").Controls.Cast(Of CTRL_SELFILTRO)().ToList()
+                seen = String.Join(" ", rows.Select(Function(r) r.Controls("txtNomCampo").Text & ":" & r.Controls("txtOperador").Text & ":" & If(r.dtpFiltro.Visible, "date", "text")))
+                rows(0).txtFiltro.Text = "O'Neil"
+                rows(1).txtFiltro.Text = "18 AND 30"
+                rows(2).dtpFiltro.Value = #3/15/2024#
+                Dialogs.Find(Of Button)(form, "btnAplicar").PerformClick()
+            End Sub))
+        Assert.Equal("nombre:=:text edad:BETWEEN:text alta:>=:date", seen)
+        Assert.Equal("NOMBRE ='O''Neil' AND EDAD BETWEEN 18 AND 30  AND ALTA >= '" & #3/15/2024#.ToShortDateString & "' OR ESTADO ='A'", where)
+    End Sub
+
+    <Fact>
+    Public Sub WithNoRowToAskNoDialogOpens()
+        Dim id = Save(43, "x", False, {"ESTADO", "System.String", "=", "A", False}, {"EDAD", "System.Int16", ">", "20", False})
+        Dim where As String = Nothing
+        Assert.Empty(Dialogs.Answering(Sub() where = CLS_TEMPLATEFILTERS.getTemplateFilterString(id), Sub(form) Assert.Fail("opened " & form.Name)))
+        Assert.Equal("ESTADO ='A' AND EDAD >'20'", where)
+    End Sub
+
+    <Fact>
+    Public Sub FilterRowAndAskedRowAsBuilt()
+        Dim panel As New Panel
+        Dim text = Row(panel, "rtf_user", "System.String", "LIKE", "", True, "OR")
+        Dim fecha = Row(panel, "rtf_dateupd", "System.DateTime", "<=", #1/1/2020#, False)
+        Assert.Equal({"=", "<>", ">", ">=", "<", "<=", "LIKE", "BETWEEN"}, text.cboOperador.Items.Cast(Of DataRowView).Select(Function(r) r("Operador")).ToArray())
+        Assert.Equal({"AND", "OR"}, text.cboConcatena.Items.Cast(Of String).ToArray())
+        Assert.Equal({"OR|True|True|False|None|@rtf_user_0|0", "AND|False|False|True|None|@rtf_dateupd_1|38"},
+                     {text, fecha}.Select(Function(c) String.Join("|", c.cboConcatena.Text, c.chkPreguntar.Checked, c.txtFiltro.Visible, c.dtpFiltro.Visible,
+                                                                   c.EnvironmentVariablesComboBoxEdit.Text, c.NombreFiltro, c.Top)).ToArray())
+        text.Tab_Enc = "TemplateFilters_Enc"
+        text.EnvironmentVariablesComboBoxEdit.SelectedIndex = Common.EntityObjects.CLS_EnvironmentVariables.eVariable.Usuario
+        fecha.EnvironmentVariablesComboBoxEdit.SelectedIndex = Common.EntityObjects.CLS_EnvironmentVariables.eVariable.FechaActual
+        Dim area As New Panel
+        Dim bar As New StatusBar
+        bar.Panels.AddRange({New StatusBarPanel, New StatusBarPanel})
+        Dim asked = {New CTRL_SELFILTRO(area, text, bar), New CTRL_SELFILTRO(area, fecha, bar)}
+        For Each a In asked
+            a.addControl()
+        Next
+        Assert.Equal({"rtf_user|LIKE|False|tester|True|20", "rtf_dateupd|<=|False|" & Today.ToShortDateString & "|False|60"},
+                     asked.Select(Function(a) String.Join("|", a.Controls("txtNomCampo").Text, a.Controls("txtOperador").Text, a.Controls("txtOperador").Enabled,
+                                                          If(a.dtpFiltro.Visible, a.dtpFiltro.Value.ToShortDateString, a.txtFiltro.Text), a.txtFiltro.Visible, a.Top)).ToArray())
+        db.Query("INSERT INTO TemplateFilters_Enc (rtf_user, tpl_id, rtf_filter, rtf_querydesc) VALUES ('helga', 99, 'x', 'y')")
+        Dim listed As String = Nothing
+        Assert.Empty(Dialogs.Answering(Sub() GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                                                Invoke(asked(0).txtFiltro, {New KeyEventArgs(Keys.F4)}),
+            Sub(form)
+                Dim grid = form.Controls.OfType(Of DataGridView).First()
+                listed = form.Text & ": " & String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value).OrderBy(Function(v) v))
+                grid.CurrentCell = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells(0).Value = "helga").Cells(0)
+                form.Controls.OfType(Of Button).First().PerformClick()
+            End Sub))
+        Assert.Equal("Ayuda General: rtf_user: helga,tester", listed)
+        Assert.Equal("helga", asked(0).txtFiltro.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CheckBookStructKeepsTheFiltersBook()
+        Dim book = db.Query("SELECT CVE_DOC FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist'").Rows(0)(0)
+        Assert.Empty(Dialogs.Answering(Sub() Call New CLS_TEMPLATEFILTERS().checkBookStruct()))
+        Assert.Equal({book, "TemplateFilters_Enc", "TemplateFilters_Det"}, {CLS_TEMPLATEFILTERS.getInternalBookId(), CLS_TEMPLATEFILTERS.getEncTableName(), CLS_TEMPLATEFILTERS.getDetTableName()})
+        Assert.Equal(1, db.Query("SELECT COUNT(*) FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist'").Rows(0)(0))
     End Sub
 End Class

@@ -200,7 +200,7 @@ Partial Public Class CTRL_SELFILTRO
                         txtOperador.Enabled = False
                     End If
 
-                    If tipoCampo = "System.DateTime" OrElse tipoCampo = "Date" Then
+                    If tipoCampo.ToUpper = cte_enumTipoDato.fecha OrElse tipoCampo = "Date" Then
                         'Agregar el data
                         If dtpFiltro IsNot Nothing Then
                             dtpFiltro.Visible = True
