@@ -7,13 +7,17 @@ Public Class FiltersTests
 
     Public Sub New(fixture As DatabaseFixture)
         db = fixture
-        ' DOCUMENTO and internal_tables2 come with the templates' internal books; made here only while they are missing.
-        db.Query("IF OBJECT_ID('DOCUMENTO') IS NULL BEGIN CREATE TABLE DOCUMENTO (CVE_DOC INT IDENTITY(1,1) PRIMARY KEY, DESC_DOC VARCHAR(100), ESTADO VARCHAR(10)) " &
-                 "CREATE TABLE internal_tables2 (it2_it_id INT, it2_section VARCHAR(50), it2_value VARCHAR(128)) END")
-        db.Query("IF NOT EXISTS (SELECT 1 FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist') BEGIN " &
+        ' The templates' internal books bring DOCUMENTO, PLANTILLA and internal_tables2; while they are missing, the filters'
+        ' book stands here in tables of those names. Then the book is made sure of, as a program does before using filters.
+        db.Query("IF OBJECT_ID('DOCUMENTO') IS NULL BEGIN " &
+                 "CREATE TABLE DOCUMENTO (CVE_DOC INT IDENTITY(1,1) PRIMARY KEY, DESC_DOC VARCHAR(50), ESTADO VARCHAR(10)) " &
+                 "CREATE TABLE PLANTILLA (CVE_PLA INT, DESC_DOC VARCHAR(50), ESTADO VARCHAR(10), TIPO_BLOQ INT) " &
+                 "CREATE TABLE internal_tables2 (it2_it_id INT, it2_section VARCHAR(20), it2_value VARCHAR(128)) " &
                  "INSERT INTO DOCUMENTO (DESC_DOC, ESTADO) VALUES ('TemplateFilters_Sist', 'ACTIVO') " &
-                 "INSERT INTO internal_tables2 (it2_it_id, it2_section, it2_value) SELECT CVE_DOC, 'enc_tablename', 'TemplateFilters_Enc' FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist' " &
-                 "INSERT INTO internal_tables2 (it2_it_id, it2_section, it2_value) SELECT CVE_DOC, 'det_tablename', 'TemplateFilters_Det' FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist' END")
+                 "INSERT INTO PLANTILLA SELECT CVE_DOC, DESC_DOC, ESTADO, 0 FROM DOCUMENTO " &
+                 "INSERT INTO internal_tables2 SELECT CVE_DOC, 'enc_tablename', 'TemplateFilters_Enc' FROM DOCUMENTO " &
+                 "INSERT INTO internal_tables2 SELECT CVE_DOC, 'det_tablename', 'TemplateFilters_Det' FROM DOCUMENTO END")
+        Dialogs.Answering(Sub() Call New CLS_TEMPLATEFILTERS().checkBookStruct())
     End Sub
 
     ''' <summary>One filter row as the filter editor builds it in its panel.</summary>
@@ -131,10 +135,11 @@ Public Class FiltersTests
     End Sub
 
     <Fact>
-    Public Sub CheckBookStructKeepsTheFiltersBook()
-        Dim book = db.Query("SELECT CVE_DOC FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist'").Rows(0)(0)
+    Public Sub CheckBookStructMakesTheFiltersBookOnce()
         Assert.Empty(Dialogs.Answering(Sub() Call New CLS_TEMPLATEFILTERS().checkBookStruct()))
-        Assert.Equal({book, "TemplateFilters_Enc", "TemplateFilters_Det"}, {CLS_TEMPLATEFILTERS.getInternalBookId(), CLS_TEMPLATEFILTERS.getEncTableName(), CLS_TEMPLATEFILTERS.getDetTableName()})
+        Dim book = CLS_INTERNALBOOKSTRUCT.getInternalBookId(CLS_TEMPLATEFILTERS.bookName_)
+        Assert.True(book > 0)
+        Assert.Equal({book.ToString, "TemplateFilters_Enc", "TemplateFilters_Det"}, {CLS_TEMPLATEFILTERS.getInternalBookId().ToString, CLS_TEMPLATEFILTERS.getEncTableName(), CLS_TEMPLATEFILTERS.getDetTableName()})
         Assert.Equal(1, db.Query("SELECT COUNT(*) FROM DOCUMENTO WHERE DESC_DOC = 'TemplateFilters_Sist'").Rows(0)(0))
     End Sub
 End Class

@@ -128,12 +128,10 @@ CREATE TABLE [TemplateFilters_Det] (
     [rtfd_deleted] BIT NOT NULL DEFAULT 0
 )
 GO
--- The internal book itself (its tables come with the templates' internal books).
-IF OBJECT_ID('DOCUMENTO') IS NOT NULL AND OBJECT_ID('internal_tables2') IS NOT NULL
+-- The tables of the internal book TemplateFilters_Sist (internal_tables2 reads them once checkBookStruct made the book).
+IF OBJECT_ID('INTERNAL_BOOK_TABLES') IS NOT NULL
 BEGIN
-    INSERT INTO [DOCUMENTO] ([DESC_DOC], [ESTADO]) VALUES ('TemplateFilters_Sist', 'ACTIVO')
-    INSERT INTO [internal_tables2] ([it2_it_id], [it2_section], [it2_value])
-        SELECT [CVE_DOC], 'enc_tablename', 'TemplateFilters_Enc' FROM [DOCUMENTO] WHERE [DESC_DOC] = 'TemplateFilters_Sist'
-        UNION ALL SELECT [CVE_DOC], 'det_tablename', 'TemplateFilters_Det' FROM [DOCUMENTO] WHERE [DESC_DOC] = 'TemplateFilters_Sist'
+    INSERT INTO [INTERNAL_BOOK_TABLES] ([BOOK_NAME], [SECTION], [TABLE_NAME]) VALUES ('TemplateFilters_Sist', 'enc_tablename', 'TemplateFilters_Enc')
+    INSERT INTO [INTERNAL_BOOK_TABLES] ([BOOK_NAME], [SECTION], [TABLE_NAME]) VALUES ('TemplateFilters_Sist', 'det_tablename', 'TemplateFilters_Det')
 END
 GO
