@@ -30,9 +30,9 @@ Public Class FiltersTests
         Return f
     End Function
 
-    Private Function Save(templateId As Integer, selection As String, modified As Boolean, ParamArray rows As Object()()) As Integer
+    Private Function Save(templateId As Integer, ParamArray rows As Object()()) As Integer
         Dim panel As New Panel
-        Dim f As New CLS_TEMPLATEFILTERS With {.TEMPLATEID = templateId, .FILTERSELECTION = selection, .FILTERDESCRIPTION = "filtro " & templateId, .MODIFIEDQUERY = modified,
+        Dim f As New CLS_TEMPLATEFILTERS With {.TEMPLATEID = templateId, .FILTERSELECTION = "x", .FILTERDESCRIPTION = "filtro " & templateId,
             .FILTERCOLLECTION = rows.Select(Function(r) Row(panel, r(0), r(1), r(2), r(3), r(4), If(r.Length > 5, r(5), "AND"))).ToArray()}
         Assert.Empty(Dialogs.Answering(Sub() f.save()))
         Return f.FILTERID
@@ -45,13 +45,13 @@ Public Class FiltersTests
             .FILTERCOLLECTION = {Row(panel, "NOMBRE", "System.String", "=", "Ana", True), Row(panel, "ALTA", "System.DateTime", ">=", #2/1/2024#, False, "OR")}}
         Dim first = 0, second = 0
         Dim loaded As CLS_TEMPLATEFILTERS = Nothing
-        Assert.Equal("", String.Join("~", Dialogs.Answering(Sub()
+        Assert.Empty(Dialogs.Answering(Sub()
                                            first = f.save()
                                            f.FILTERSELECTION = "NOMBRE LIKE @NOMBRE_0"
                                            f.FILTERCOLLECTION(0).txtFiltro.Text = "An%"
                                            second = f.save()
                                            loaded = New CLS_TEMPLATEFILTERS(first)
-                                       End Sub)))
+                                       End Sub))
         Assert.True(first > 0)
         Assert.Equal({first, first}, {f.FILTERID, second})
         Assert.Equal(1, db.Query("SELECT COUNT(*) FROM TemplateFilters_Enc WHERE tpl_id = 41").Rows(0)(0))
@@ -72,7 +72,7 @@ Public Class FiltersTests
 
     <Fact>
     Public Sub AsksTheMarkedRowsAndBuildsTheWhere()
-        Dim id = Save(42, "x", False, {"NOMBRE", "System.String", "=", "", True}, {"EDAD", "System.Int16", "BETWEEN", "", True},
+        Dim id = Save(42, {"NOMBRE", "System.String", "=", "", True}, {"EDAD", "System.Int16", "BETWEEN", "", True},
                       {"ALTA", "System.DateTime", ">=", Today, True}, {"ESTADO", "System.String", "=", "A", False, "OR"})
         Dim seen As String = Nothing
         Dim where As String = Nothing
@@ -91,9 +91,14 @@ Public Class FiltersTests
 
     <Fact>
     Public Sub WithNoRowToAskNoDialogOpens()
-        Dim id = Save(43, "x", False, {"ESTADO", "System.String", "=", "A", False}, {"EDAD", "System.Int16", ">", "20", False})
-        Dim where As String = Nothing
-        Assert.Empty(Dialogs.Answering(Sub() where = CLS_TEMPLATEFILTERS.getTemplateFilterString(id), Sub(form) Assert.Fail("opened " & form.Name)))
+        Dim id = Save(43, {"ESTADO", "System.String", "=", "A", False}, {"EDAD", "System.Int16", ">", "20", False})
+        Dim where As String = Nothing, opened As String = Nothing
+        Assert.Empty(Dialogs.Answering(Sub() where = CLS_TEMPLATEFILTERS.getTemplateFilterString(id),
+                                       Sub(form)
+                                           opened = form.Name
+                                           form.Close()
+                                       End Sub))
+        Assert.Null(opened)
         Assert.Equal("ESTADO ='A' AND EDAD >'20'", where)
     End Sub
 
