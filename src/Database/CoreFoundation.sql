@@ -449,3 +449,38 @@ GO
 INSERT INTO [INTERNAL_BOOK_TABLES] ([BOOK_NAME], [SECTION], [TABLE_NAME]) VALUES ('TemplatePages_Sist', 'enc_tablename', 'TEMPLATEPAGES')
 INSERT INTO [INTERNAL_BOOK_TABLES] ([BOOK_NAME], [SECTION], [TABLE_NAME]) VALUES ('TemplatePages_Sist', 'det_tablename', 'TEMPLATEPAGES')
 GO
+
+-- Template filters (CLS_TEMPLATEFILTERS): header and detail rows of the internal book
+-- TemplateFilters_Sist, whose table names internal_tables2 gives. rtfd_ask is compared with 1 (an int).
+CREATE TABLE [TemplateFilters_Enc] (
+    [rtf_id] INT IDENTITY(1,1) PRIMARY KEY,
+    [rtf_dateupd] DATETIME,
+    [rtf_user] VARCHAR(50),
+    [tpl_id] INT,
+    [rtf_filter] VARCHAR(4000),
+    [rtf_querydesc] VARCHAR(1000),
+    [rtf_modified_query] BIT DEFAULT 0,
+    [rtf_deleted] BIT NOT NULL DEFAULT 0
+)
+GO
+CREATE TABLE [TemplateFilters_Det] (
+    [rtfd_id] INT IDENTITY(1,1) PRIMARY KEY,
+    [rtf_id] INT NOT NULL,
+    [rtf_dateupd] DATETIME,
+    [rtf_user] VARCHAR(50),
+    [rtfd_name] VARCHAR(150),
+    [rtfd_concat] VARCHAR(3),
+    [rtfd_descfield] VARCHAR(150),
+    [rtfd_field] VARCHAR(128),
+    [rtfd_typefield] VARCHAR(50),
+    [rtfd_typesec] VARCHAR(10),
+    [rtfd_operator] VARCHAR(20),
+    [rtfd_value] VARCHAR(1000),
+    [rtfd_ask] INT DEFAULT 0,
+    [rtfd_deleted] BIT NOT NULL DEFAULT 0
+)
+GO
+-- The tables of the internal book TemplateFilters_Sist (internal_tables2 reads them once checkBookStruct made the book).
+INSERT INTO [INTERNAL_BOOK_TABLES] ([BOOK_NAME], [SECTION], [TABLE_NAME]) VALUES ('TemplateFilters_Sist', 'enc_tablename', 'TemplateFilters_Enc')
+INSERT INTO [INTERNAL_BOOK_TABLES] ([BOOK_NAME], [SECTION], [TABLE_NAME]) VALUES ('TemplateFilters_Sist', 'det_tablename', 'TemplateFilters_Det')
+GO
