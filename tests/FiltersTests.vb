@@ -7,16 +7,7 @@ Public Class FiltersTests
 
     Public Sub New(fixture As DatabaseFixture)
         db = fixture
-        ' The templates' internal books bring DOCUMENTO, PLANTILLA and internal_tables2; while they are missing, the filters'
-        ' book stands here in tables of those names. Then the book is made sure of, as a program does before using filters.
-        db.Query("IF OBJECT_ID('DOCUMENTO') IS NULL BEGIN " &
-                 "CREATE TABLE DOCUMENTO (CVE_DOC INT IDENTITY(1,1) PRIMARY KEY, DESC_DOC VARCHAR(50), ESTADO VARCHAR(10)) " &
-                 "CREATE TABLE PLANTILLA (CVE_PLA INT, DESC_DOC VARCHAR(50), ESTADO VARCHAR(10), TIPO_BLOQ INT) " &
-                 "CREATE TABLE internal_tables2 (it2_it_id INT, it2_section VARCHAR(20), it2_value VARCHAR(128)) " &
-                 "INSERT INTO DOCUMENTO (DESC_DOC, ESTADO) VALUES ('TemplateFilters_Sist', 'ACTIVO') " &
-                 "INSERT INTO PLANTILLA SELECT CVE_DOC, DESC_DOC, ESTADO, 0 FROM DOCUMENTO " &
-                 "INSERT INTO internal_tables2 SELECT CVE_DOC, 'enc_tablename', 'TemplateFilters_Enc' FROM DOCUMENTO " &
-                 "INSERT INTO internal_tables2 SELECT CVE_DOC, 'det_tablename', 'TemplateFilters_Det' FROM DOCUMENTO END")
+        ' The filters' internal book is made sure of, as a program does before using filters.
         Dialogs.Answering(Sub() Call New CLS_TEMPLATEFILTERS().checkBookStruct())
     End Sub
 
