@@ -97,3 +97,68 @@ CREATE TABLE [BOOK_MISSION_LINK] (
     [ESTATUS] CHAR(1) DEFAULT 'A'
 )
 GO
+
+-- Reports and workspaces (CLS_Reportes, CLS_WORKSPACE, CLS_BLOQUE.refreshWorkSpace, ModFunciones.reconstructEnc).
+-- A workspace's own tables are named by its block: the header table BLOQUES_AREAS.TAB_ENC (Account, the
+-- report's columns, CVE_DOC, Encrip, [User]), its per-user copy <TAB_ENC>_<Iniciales>, ELB_<TAB_ENC> (the
+-- workspace query's columns, among them CVE_DOC, CONS, BG, CVE_BLOQ, FOL_ACT, BG_IMPORT, ULT_PASW, ULT_ACC and
+-- AUTHOR_UPDATE), eLbMisProcess<CVE_BLOQ> (the workspace report) and the procedure eBookmisProcess<cve_campo>,
+-- which gives the workspace's filter rows in the columns of CONSULTAS_PREGUNTAS.
+CREATE TABLE [CONSULTAS] (
+    [id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Descripcion] VARCHAR(100) NOT NULL,
+    [SQL_CONSULTA1] NVARCHAR(4000), [SQL_CONSULTA2] NVARCHAR(4000), [SQL_CONSULTA3] NVARCHAR(4000),
+    [base] BIT DEFAULT 0,
+    [reporte1] NVARCHAR(4000), [reporte2] NVARCHAR(4000), [reporte3] NVARCHAR(4000),
+    [reporte_x] INT DEFAULT 1,
+    [IDTABLERO] INT DEFAULT 0,
+    [commonTemplate] BIT DEFAULT 0,
+    [CAMPO6] VARCHAR(128),
+    [IDESTATUS] CHAR(1) NOT NULL DEFAULT 'A'
+)
+GO
+-- The questions a report asks before it runs (ID_CONF = CONSULTAS.id).
+CREATE TABLE [CONSULTAS_PREGUNTAS] (
+    [ID] INT IDENTITY(1,1) PRIMARY KEY,
+    [ID_CONF] INT NOT NULL,
+    [VARIABLE] VARCHAR(50) NOT NULL,
+    [DESCRIPCION] VARCHAR(100),
+    [COMPARATIVO] VARCHAR(20),
+    [TIPO_DATO] VARCHAR(20),
+    [TABLADATO] VARCHAR(128),
+    [CAMPO] VARCHAR(128),
+    [DEFVALUE] VARCHAR(100)
+)
+GO
+-- The workspace columns that CLS_BLOQUE.refreshWorkSpace reads besides the blocks' own.
+ALTER TABLE [BLOQUES] ADD [cve_campo] INT NULL, [ReportEncrypt] BIT NULL
+GO
+-- One report, or every active one when no id is given.
+CREATE PROCEDURE SP_REPORTE_CONS @id INT = NULL
+AS
+    SELECT [id], [Descripcion], [SQL_CONSULTA1], [SQL_CONSULTA2], [SQL_CONSULTA3], [base], [reporte1], [reporte2], [reporte3],
+           [reporte_x], [IDTABLERO], [CAMPO6], [IDESTATUS], [commonTemplate]
+    FROM [CONSULTAS] WHERE [IDESTATUS] = 'A' AND (@id IS NULL OR [id] = @id) ORDER BY [id]
+GO
+-- A new report; gives back its id.
+CREATE PROCEDURE SP_REPORT_CONS @Descripcion VARCHAR(100), @SQL_CONSULTA1 NVARCHAR(4000), @SQL_CONSULTA2 NVARCHAR(4000),
+    @SQL_CONSULTA3 NVARCHAR(4000), @base BIT, @reporte1 NVARCHAR(4000), @reporte2 NVARCHAR(4000), @reporte3 NVARCHAR(4000),
+    @reporte_x INT, @IDTABLERO INT, @commonTemplate BIT, @CAMPO6 VARCHAR(128), @IDESTATUS CHAR(1)
+AS
+    INSERT INTO [CONSULTAS] ([Descripcion], [SQL_CONSULTA1], [SQL_CONSULTA2], [SQL_CONSULTA3], [base], [reporte1], [reporte2], [reporte3],
+                             [reporte_x], [IDTABLERO], [commonTemplate], [CAMPO6], [IDESTATUS])
+    VALUES (@Descripcion, @SQL_CONSULTA1, @SQL_CONSULTA2, @SQL_CONSULTA3, @base, @reporte1, @reporte2, @reporte3,
+            @reporte_x, @IDTABLERO, @commonTemplate, @CAMPO6, ISNULL(@IDESTATUS, 'A'))
+    SELECT CAST(SCOPE_IDENTITY() AS INT)
+GO
+CREATE PROCEDURE SP_REPORT_PARAM_CONS @id INT
+AS
+    SELECT [VARIABLE], [DESCRIPCION], [COMPARATIVO], [TIPO_DATO], [TABLADATO], [CAMPO], [DEFVALUE], [ID_CONF]
+    FROM [CONSULTAS_PREGUNTAS] WHERE [ID_CONF] = @id ORDER BY [ID]
+GO
+-- Logical delete of a catalogue row; catalogue 43 is the reports. Gives back the rows marked.
+CREATE PROCEDURE SP_DLT_CATALOGO @id INT, @catalogo INT
+AS
+    UPDATE [CONSULTAS] SET [IDESTATUS] = 'B' WHERE [id] = @id AND @catalogo = 43
+    SELECT @@ROWCOUNT
+GO

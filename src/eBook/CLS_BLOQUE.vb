@@ -938,7 +938,7 @@ Namespace eBook
                 If Not es_AreaTrabajo Then Exit Sub
 
                 Dim _strquery As String
-                Dim strTmp As String = "select TAB_ENC, TAB_DET, AREA_TRABAJO, WORKSPACE_QUERY, SAVE_QUERY, DELETE_QUERY from bloques Where cve_bloq=" & _cve_bloq
+                Dim strTmp As String = "select TAB_ENC, TAB_DET, AREA_TRABAJO, WORKSPACE_QUERY, SAVE_QUERY, DELETE_QUERY, cve_campo, ReportEncrypt from bloques Where cve_bloq=" & _cve_bloq
                 Dim dtinfowork As DataTable = SqlHelper.ExecuteDatatable(strTmp, CONFIG.CONN_STRING_BOOK)
                 Dim _actualquery As String = String.Empty
                 Dim _Result As String
@@ -992,12 +992,12 @@ Namespace eBook
 limpiar:
                     Dim dtFoliosTmp As New DataTable("View_Folio_Tmp")
                     Try
-                        _strquery = "IF NOT EXISTS (SELECT * FROM ELB_" & TAB_ENC.Trim & ") TRUNCATE TABLE ELB_" & TAB_ENC.Trim
+                        _strquery = "IF EXISTS (SELECT * FROM ELB_" & TAB_ENC.Trim & ") TRUNCATE TABLE ELB_" & TAB_ENC.Trim
                         SqlHelper.ExecuteNonQuery(_strquery, CONFIG.CONN_STRING_BOOK)
                     Catch
                     End Try
 
-                    _strquery = Mid(_actualquery.Trim.ToUpper, 1, InStr(_actualquery.Trim.ToUpper, "WHERE") - 1) & "tmp INTO ELB_" & TAB_ENC.Trim & " " & Mid(_actualquery.Trim.ToUpper, InStr(_actualquery.Trim.ToUpper, "WHERE")) & ";"
+                    _strquery = "INSERT INTO ELB_" & TAB_ENC.Trim & " SELECT * FROM (" & Mid(_actualquery.Trim.ToUpper, 1, InStr(_actualquery.Trim.ToUpper, "WHERE") - 1) & ") tmp " & Mid(_actualquery.Trim.ToUpper, InStr(_actualquery.Trim.ToUpper, "WHERE")) & ";"
                     dtFoliosTmp.Clear()
                     Try
                         Dim cnn As SqlConnection = New SqlConnection(CONFIG.CONN_STRING_BOOK)
@@ -1031,13 +1031,13 @@ limpiar:
 
                     Application.DoEvents()
 
-                    _strquery = "UPDATE ELB_" & TAB_ENC.Trim & " SET  " & sqlCamposENC & ";"
+                    _strquery = "UPDATE ELB_" & TAB_ENC.Trim & " SET CVE_DOC = " & _cve_doc & ";"
                     cmd.CommandText = _strquery
                     Dim adapter2 As New SqlDataAdapter(cmd)
                     dtFoliosTmp.Clear()
                     adapter2.Fill(dtFoliosTmp)
 
-                    _strquery = "UPDATE ELB_" & TAB_ENC.Trim & " SET ULT_PASW = " & _cve_bloq & ", ULT_ACC = CONVERT(datetime, '" & Now.ToShortDateString & "', 103), AUTHOR_UPDATE = '" & gUsuario.Iniciales & "';"
+                    _strquery = "UPDATE ELB_" & TAB_ENC.Trim & " SET ULT_PASW = " & _cve_bloq & ", ULT_ACC = CONVERT(datetime, '" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "', 103), AUTHOR_UPDATE = '" & gUsuario.Iniciales & "';"
                     SqlHelper.ExecuteNonQuery(_strquery, CONFIG.CONN_STRING_BOOK)
                     Application.DoEvents()
                 End If

@@ -178,7 +178,8 @@ Namespace eBook
                     strR1 = Mid(SentenciaSql, 1, 4000)
                     strR2 = Mid(SentenciaSql, 4001, 4000)
                     strR3 = Mid(SentenciaSql, 8001, 4000)
-                    Return SqlHelper.ExecuteScalar("EXEC " & My.Resources.SP_REPORT_CONS & " " & sqlEscape(_nombre) & ", " & sqlEscape(strQ1) & ", " & sqlEscape(strQ2) & ", " & sqlEscape(strQ3) & ", " & IIf(_basico, 1, 0) & ", " & sqlEscape(strR1) & "," & sqlEscape(strR2) & "," & sqlEscape(strR3) & "," & _reporteX & "," & _tablero & "," & IIf(Me._commonTemplate, 1, 0) & "," & My.Resources.NULL & ", " & My.Resources.NULL, CONFIG.CONN_STRING_BOOK)
+                    _id = SqlHelper.ExecuteScalar("EXEC " & My.Resources.SP_REPORT_CONS & " '" & sqlEscape(_nombre) & "', '" & sqlEscape(strQ1) & "', '" & sqlEscape(strQ2) & "', '" & sqlEscape(strQ3) & "', " & IIf(_basico, 1, 0) & ", '" & sqlEscape(strR1) & "','" & sqlEscape(strR2) & "','" & sqlEscape(strR3) & "'," & _reporteX & "," & _tablero & "," & IIf(Me._commonTemplate, 1, 0) & "," & My.Resources.NULL & ", " & My.Resources.NULL, CONFIG.CONN_STRING_BOOK)
+                    Return _id
                 End If
             Catch ex As Exception
                 MessageBox.Show(My.Resources.ERR_STORE + ex.TargetSite.Name + My.Resources.CAUSA + ex.Message, My.Resources.EXCEPTION, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -200,7 +201,7 @@ Namespace eBook
                     strR1 = Mid(SentenciaSql, 1, 4000)
                     strR2 = Mid(SentenciaSql, 4001, 4000)
                     strR3 = Mid(SentenciaSql, 8001, 4000)
-                    Return SqlHelper.ExecuteScalar("UPDATE " & My.Resources.TABLA_CONSULTAS & " SET SQL_CONSULTA1 = '" & Replace(strQ1, "'", "''") & "', SQL_CONSULTA2 = '" & Replace(strQ2, "'", "''") & "', SQL_CONSULTA3 = '" & Replace(strQ3, "'", "''") & "', reporte1= '" & Replace(strR1, "'", "''") & "', reporte2='" & Replace(strR2, "'", "''") & "', reporte3='" & Replace(strR3, "'", "''") & "' WHERE id = " & _id & "", CONFIG.CONN_STRING_BOOK)
+                    Return SqlHelper.ExecuteScalar("UPDATE " & My.Resources.TABLA_CONSULTAS & " SET SQL_CONSULTA1 = '" & Replace(strQ1, "'", "''") & "', SQL_CONSULTA2 = '" & Replace(strQ2, "'", "''") & "', SQL_CONSULTA3 = '" & Replace(strQ3, "'", "''") & "', reporte1= '" & Replace(strR1, "'", "''") & "', reporte2='" & Replace(strR2, "'", "''") & "', reporte3='" & Replace(strR3, "'", "''") & "' WHERE id = " & _id & " SELECT " & _id, CONFIG.CONN_STRING_BOOK)
                 End If
             Catch ex As Exception
                 MessageBox.Show(My.Resources.ERR_STORE + ex.TargetSite.Name + My.Resources.CAUSA + ex.Message, My.Resources.EXCEPTION, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -210,7 +211,7 @@ Namespace eBook
         Public Function deletelog() As Integer
             Try
                 If _id > 0 Then
-                    deletelog(_id)
+                    Return deletelog(_id)
                 Else
                     MessageBox.Show(My.Resources.NO_SE_PUEDEN_ELIMINAR, My.Resources.ELIMINACIONES, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
@@ -299,7 +300,7 @@ Namespace eBook
                     spName = spName & My.Resources.UNDERLINE & Login.Trim
                 End If
 
-                spText = Replace(ReportQuery.Trim, My.Resources.SELECT_WORD, String.Empty)
+                spText = Replace(ReportQuery.Trim, My.Resources.SELECT_WORD, String.Empty, 1, 1)
                 Dim strDrop As String = String.Empty
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable("Select name from sysobjects Where id = object_id(N'" + spName + My.Resources.SQL_V_RPT, CONFIG.CONN_STRING_BOOK)
                 If (Not dt Is Nothing AndAlso dt.Rows.Count > 0) Then

@@ -142,7 +142,7 @@ Namespace eBook
         Public Function ModifyTables(CtrlBookInfo As CTRL_REPORTBOOKSINFO) As Boolean
 
 
-            ModifyTables(CtrlBookInfo, Nothing)
+            Return ModifyTables(CtrlBookInfo, Nothing)
 
         End Function
 
@@ -285,7 +285,7 @@ Namespace eBook
 
                 Dim info As New CLS_BLOQUE(bot)
                 tablainfo = Nothing
-                tablainfo = SqlHelper.ExecuteDatatable(String.Concat("Select TABLA From " & info.TAB_ENC, " Where LINEA = "), CONFIG.CONN_STRING_BOOK)
+                tablainfo = SqlHelper.ExecuteDatatable(String.Concat("Select TABLA From " & info.TAB_ENC, " Where LINEA = " & esq), CONFIG.CONN_STRING_BOOK)
 
                 If tablainfo Is Nothing Then Exit Try
 

@@ -133,7 +133,7 @@ Public Class CTRL_REPORTBOOKSINFO
                                     _Books.Rows.Add(dr)
 
                                 ElseIf InStr(Operand.Trim, "NUMERADO EN") > 0 AndAlso Operand.Length > 5 AndAlso Mid(Operand, 6).Trim <> String.Empty Then
-                                    S_Operands = Split(Mid(Operand, 6), " OR ")
+                                    S_Operands = Split(Mid(Operand, InStr(Operand, "NUMERADO EN") + 11), " OR ")
 
                                     If S_Operands.Length > 0 Then
                                         For Each Str_Operand As String In S_Operands

@@ -96,7 +96,7 @@ Namespace eBook
 
             Try
 
-                SQL = "Delete from " & table_name & " Where Account = " & table_name
+                SQL = "Delete from " & table_name & " Where Account = '" & sqlEscape(table_name) & "'"
                 SqlHelper.ExecuteNonQuery(SQL, CONFIG.CONN_STRING_BOOK)
 
                 SQL = Mid(sqlstatement.Trim.ToUpper, 1, InStr(sqlstatement.Trim.ToUpper, "FROM") - 1) & " From " & table_name & " where Account in (select Account " & Mid(sqlstatement.Trim.ToUpper, InStr(sqlstatement.Trim.ToUpper, "FROM")) & ")"
@@ -127,7 +127,7 @@ Namespace eBook
                     If dt.Rows.Count > 0 Then
                         Dim accountValue As Object = dt.Rows(0)("Account")
 
-                        SQL = "delete from " & table_name & " where Account=@Account)"
+                        SQL = "delete from " & table_name & " where Account=@Account"
                         ExecuteWithAccount(SQL, accountValue)
 
 
@@ -137,14 +137,14 @@ Namespace eBook
                         SQL = "update " & table_name & " set Account=@Account "
                         ExecuteWithAccount(SQL, accountValue)
 
-                        SQL = "insert into " & table_name & "(" & QuoteIdentifier(accountValue.ToString.Trim) & ") values(@Account)"
+                        SQL = "insert into " & table_name & "(Account) values(@Account)"
                         ExecuteWithAccount(SQL, accountValue)
                     End If
 
                 End If
 
 
-                SQL = "update " & table_name & " set " & Book.sqlCamposENC & " "
+                SQL = "update " & table_name & " set CVE_DOC = " & Book.CVE_DOC & " "
                 cmd.CommandText = SQL
                 Dim da2 As New SqlDataAdapter(cmd)
 
@@ -163,7 +163,7 @@ Namespace eBook
                     SqlHelper.ExecuteNonQuery(SQL, CONFIG.CONN_STRING_BOOK)
                 End If
 
-                SQL = "update " & table_name & " set Encrip=" & Book.CVE_BLOQ & ",User='" & sqlEscape(gUsuario.Iniciales) & "'"
+                SQL = "update " & table_name & " set Encrip=" & Book.CVE_BLOQ & ",[User]='" & sqlEscape(gUsuario.Iniciales) & "'"
 
                 SqlHelper.ExecuteNonQuery(SQL, CONFIG.CONN_STRING_BOOK)
 
