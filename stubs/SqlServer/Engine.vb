@@ -413,15 +413,7 @@ Namespace SqlServerStandIn
             If FindWord(ts, fromAt, "JOIN") > 0 OrElse (fromAt + 2 < ts.Count AndAlso ts(fromAt + 2).IsOp(",")) Then Return
             Dim table = ts(fromAt + 1).Text
             If Cat.TypeOfObject(table) <> "U" Then Return
-            Dim cols As New Dictionary(Of String, Tuple(Of String, Boolean, Boolean))(StringComparer.OrdinalIgnoreCase)
-            Using c As New SqliteCommand("SELECT name, pk, type FROM pragma_table_info(@t)", Cn)
-                c.Parameters.Add(New SqliteParameter("@t", table))
-                Using r = c.ExecuteReader()
-                    While r.Read()
-                        cols(r.GetString(0)) = Tuple.Create(r.GetString(0), r.GetInt64(1) > 0, r.GetInt64(1) > 0 AndAlso r.GetString(2).Equals("INTEGER", StringComparison.OrdinalIgnoreCase))
-                    End While
-                End Using
-            End Using
+            Dim cols = ColumnsOf(table).ToDictionary(Function(x) x.Item1, StringComparer.OrdinalIgnoreCase)
             rs.BaseTable = table
             rs.BaseCols = New String(rs.Columns.Count - 1) {}
             rs.KeyCols = New Boolean(rs.Columns.Count - 1) {}
@@ -433,6 +425,20 @@ Namespace SqlServerStandIn
                 End If
             Next
         End Sub
+
+        ''' <summary>A table's columns: name, part of the key, IDENTITY (an INTEGER key).</summary>
+        Private Function ColumnsOf(table As String) As List(Of Tuple(Of String, Boolean, Boolean))
+            Dim cols As New List(Of Tuple(Of String, Boolean, Boolean))
+            Using c As New SqliteCommand("SELECT name, pk, type FROM pragma_table_info(@t)", Cn)
+                c.Parameters.Add(New SqliteParameter("@t", table))
+                Using r = c.ExecuteReader()
+                    While r.Read()
+                        cols.Add(Tuple.Create(r.GetString(0), r.GetInt64(1) > 0, r.GetInt64(1) > 0 AndAlso r.GetString(2).Equals("INTEGER", StringComparison.OrdinalIgnoreCase)))
+                    End While
+                End Using
+            End Using
+            Return cols
+        End Function
 
         Private Sub ExecSelect(src As List(Of Tok), f As Frame)
             Dim ts = Rewriter.Names(src)
@@ -542,21 +548,12 @@ Namespace SqlServerStandIn
             ' INSERT INTO t VALUES (...) with no column list leaves out an IDENTITY column, as SQL Server does
             Dim nameAt = NameEnd(ts, 2)
             If nameAt < ts.Count AndAlso ts(nameAt).Kw("VALUES") Then
-                Dim cols As New List(Of String)
-                Dim identity As String = Nothing
-                Using c As New SqliteCommand("SELECT name, pk, type FROM pragma_table_info(@t)", Cn)
-                    c.Parameters.Add(New SqliteParameter("@t", ts(nameAt - 1).Text))
-                    Using r = c.ExecuteReader()
-                        While r.Read()
-                            If r.GetInt64(1) > 0 AndAlso r.GetString(2).Equals("INTEGER", StringComparison.OrdinalIgnoreCase) Then identity = r.GetString(0) Else cols.Add(r.GetString(0))
-                        End While
-                    End Using
-                End Using
-                If identity IsNot Nothing Then
+                Dim cols = ColumnsOf(ts(nameAt - 1).Text)
+                If cols.Any(Function(x) x.Item3) Then
                     Dim list As New List(Of Tok) From {Tok.Sym("(")}
-                    For Each col In cols
+                    For Each col In cols.Where(Function(x) Not x.Item3)
                         If list.Count > 1 Then list.Add(Tok.Sym(","))
-                        list.Add(Tok.Word(col))
+                        list.Add(Tok.Word(col.Item1))
                     Next
                     list.Add(Tok.Sym(")"))
                     ts.InsertRange(nameAt, list)

@@ -350,28 +350,22 @@ Namespace SqlServerStandIn
 
         Public Sub Value(c As ColumnInfo, v As Object)
             Dim isNull = v Is Nothing OrElse TypeOf v Is DBNull
-            Select Case c.Type
-                Case ColType.NVarChar
-                    Dim b = If(isNull, Nothing, Encoding.Unicode.GetBytes(If(TypeOf v Is Byte(), Encoding.UTF8.GetString(CType(v, Byte())), Str(v))))
-                    If c.IsMax Then
-                        Plp(b)
-                    ElseIf b Is Nothing Then
-                        U16(&HFFFF)
-                    Else
-                        U16(b.Length) : Bytes(b)
-                    End If
-                    Return
-                Case ColType.VarBinary
-                    Dim b = If(isNull, Nothing, If(TypeOf v Is Byte(), CType(v, Byte()), Encoding.UTF8.GetBytes(Str(v))))
-                    If c.IsMax Then
-                        Plp(b)
-                    ElseIf b Is Nothing Then
-                        U16(&HFFFF)
-                    Else
-                        U16(b.Length) : Bytes(b)
-                    End If
-                    Return
-            End Select
+            If c.Type = ColType.NVarChar OrElse c.Type = ColType.VarBinary Then
+                Dim b As Byte() = Nothing
+                If Not isNull Then
+                    b = If(c.Type = ColType.NVarChar,
+                           Encoding.Unicode.GetBytes(If(TypeOf v Is Byte(), Encoding.UTF8.GetString(CType(v, Byte())), Str(v))),
+                           If(TypeOf v Is Byte(), CType(v, Byte()), Encoding.UTF8.GetBytes(Str(v))))
+                End If
+                If c.IsMax Then
+                    Plp(b)
+                ElseIf b Is Nothing Then
+                    U16(&HFFFF)
+                Else
+                    U16(b.Length) : Bytes(b)
+                End If
+                Return
+            End If
             If isNull Then [Byte](0) : Return
             Select Case c.Type
                 Case ColType.Int : [Byte](4) : Int(CInt(ToLong(v, c)))
