@@ -107,12 +107,8 @@ Public Class BlocksTests
 
     <Fact>
     Public Sub DetailDescriptionComesFromThePartialNamesHelpTables()
-        ' The prompt configuration is the config area's: its tables are made here only when the schema lacks them.
-        db.Query("IF OBJECT_ID('Config') IS NULL CREATE TABLE Config (ConfigName VARCHAR(50), ConfigValue VARCHAR(128), BookId INT);" &
-                 " IF NOT EXISTS (SELECT * FROM Config WHERE ConfigName = 'tabla_config') INSERT INTO Config (ConfigName, ConfigValue) VALUES ('tabla_config', 'BookPrompts'); select 1")
         Dim prompts = Rows("select ConfigValue from Config where ConfigName = 'tabla_config'")
-        Dim h = CInt(db.Query("IF OBJECT_ID('" & prompts & "') IS NULL CREATE TABLE " & prompts & " (templateId INT, HelpId INT, prompt VARCHAR(100), ListOrder INT);" &
-            " create table HLP_550 (ID int, CLAVE varchar(10), NOMBRE varchar(50)); insert into HLP_550 values (7, 'MX', 'Mexico'), (8, 'AR', 'Argentina');" &
+        Dim h = CInt(db.Query("create table HLP_550 (ID int, CLAVE varchar(10), NOMBRE varchar(50)); insert into HLP_550 values (7, 'MX', 'Mexico'), (8, 'AR', 'Argentina');" &
             " insert into TAB_EST (TabNom, Descrip, Campo1, Campo2, Campo3) values ('HLP_550', 'Paises', 'CLAVE', 'NOMBRE', ''), ('HLP_550', 'Paises', 'ID', 'CLAVE', 'NOMBRE');" &
             " select @@identity").Rows(0)(0))
         db.Query("insert into " & prompts & " (templateId, HelpId, prompt, ListOrder) values (550, " & h - 1 & ", 'Pais', 1), (550, 0, 'Nada', 2), (550, " & h & ", 'Id', 3); select 1")

@@ -5,16 +5,10 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook
 Public Class ConfigImportTests
     Private ReadOnly db As DatabaseFixture
 
-    ' The config book (its TAB_ENC is the prompt table) and help table 711 (TAB_EST is the blocks area's:
-    ' made here only while the schema lacks it).
+    ' Help table 711; the config book is the schema's own.
     Public Sub New(fixture As DatabaseFixture)
         db = fixture
-        db.Query("if not exists (select * from hdr0000) begin " &
-                 "insert into BLOQUES_AREAS (CVE_AREA_BLOQUE, TAB_ENC, TAB_DET) values (707, 'BookPromptConfig', ''); " &
-                 "insert into BLOQUES (DES_BLOQ, AREA) values ('Prompt configuration', 707); " &
-                 "insert into hdr0000 (bookId) select max(CVE_BLOQ) from BLOQUES where AREA = 707 end; " &
-                 "if object_id('TAB_EST') is null create table TAB_EST (Tab_id int, TabNom varchar(128), Descrip varchar(100), Campo1 varchar(128), Campo2 varchar(128), Campo3 varchar(128), Campo4 varchar(128)); " &
-                 "if object_id('PromptHelpRegion') is null begin create table PromptHelpRegion (Code varchar(10), Name varchar(50)); " &
+        db.Query("if object_id('PromptHelpRegion') is null begin create table PromptHelpRegion (Code varchar(10), Name varchar(50)); " &
                  "insert into PromptHelpRegion values ('N', 'North'); insert into PromptHelpRegion values ('S', 'South'); " &
                  "insert into TAB_EST (Tab_id, TabNom, Descrip, Campo1, Campo2, Campo3, Campo4) values (711, 'PromptHelpRegion', 'Regions', 'Code', 'Name', '', '') end; select 1")
     End Sub
@@ -93,26 +87,31 @@ Public Class ConfigImportTests
     <Fact>
     Public Sub SpreadsheetColumnSettingsAreSavedLoadedAndReplaced()
         Dim cnf As New CLS_FILE_VIRTUAL_CNF With {.bookCode = 5, .templateCode = 704, .WorkSheetName = "Sheet1", .BookName = "Sales's", .lastFileImported = "sales.xlsx",
-            .IncludeColumn = {"S", "N", "S"}, .ColumnName = {"Account", "Note", "Amount"}, .ColumnType = {"int", "text", "money"}, .KeyColumn = {"S", "N", "N"}, .OriginalName = {"Cuenta", "Nota", "Importe"}}
-        Dim byBook As CLS_FILE_VIRTUAL_CNF = Nothing, byTemplate As CLS_FILE_VIRTUAL_CNF = Nothing, grid As DataTable = Nothing
+            .IncludeColumn = {"S", "N", "S"}, .ColumnName = {"Account", "Notes", "Amount"}, .ColumnType = {"int", "text", "money"}, .KeyColumn = {"S", "N", "N"}, .OriginalName = {"Cuenta", "Nota", "Importe"}}
+        Dim byBook As CLS_FILE_VIRTUAL_CNF = Nothing, byTemplate As CLS_FILE_VIRTUAL_CNF = Nothing, replaced As CLS_FILE_VIRTUAL_CNF = Nothing, grid As DataTable = Nothing
         Dim msgs = Dialogs.Answering(Sub()
                                          cnf.saveConf()
-                                         cnf.saveConf()
                                          byBook = New CLS_FILE_VIRTUAL_CNF(5, 704, "Sales's")
+                                         byBook.ColumnName(1) = "Note"
+                                         byBook.saveConf()
                                          byTemplate = New CLS_FILE_VIRTUAL_CNF(704)
                                          grid = CLS_FILE_VIRTUAL_CNF.getConfigInfo(704)
                                          grid.Rows.RemoveAt(1)
                                          grid.Rows(1)("colNAme") = "Total"
                                          Assert.Equal(0, CLS_FILE_VIRTUAL_CNF.replaceConfigInfo(704, grid))
+                                         replaced = New CLS_FILE_VIRTUAL_CNF(704)
                                      End Sub)
         Assert.Empty(msgs)
         For Each loaded In {byBook, byTemplate}
-            Assert.Equal({"5", "704", "Sheet1", "Sales's", "sales.xlsx", "S,N,S", "Account,Note,Amount", "int,text,money", "0,2"},
+            Assert.Equal({"5", "704", "Sheet1", "Sales's", "sales.xlsx", "S,N,S", "Account,Note,Amount", "int,text,money", "0,2", "S,N,N", "Cuenta,Nota,Importe"},
                          {loaded.bookCode.ToString, loaded.templateCode.ToString, loaded.WorkSheetName, loaded.BookName, loaded.lastFileImported,
-                          String.Join(",", loaded.IncludeColumn), String.Join(",", loaded.ColumnName), String.Join(",", loaded.ColumnType), String.Join(",", loaded.ColumnCode)})
+                          String.Join(",", loaded.IncludeColumn), String.Join(",", loaded.ColumnName), String.Join(",", loaded.ColumnType), String.Join(",", loaded.ColumnCode),
+                          String.Join(",", loaded.KeyColumn), String.Join(",", loaded.OriginalName)})
             Assert.True(loaded.lastImportDate > Now.AddMinutes(-5))
         Next
         Assert.Equal({"Account|S|", "Total|S|"}, Rows(CLS_FILE_VIRTUAL_CNF.getConfigInfo(704), "colNAme", "incCol", "origCol"))
+        ' One bookCode for all the rows of a replace: loading by template gives them all back.
+        Assert.Equal("Account,Total", String.Join(",", replaced.ColumnName))
     End Sub
 
     <Fact>
@@ -131,7 +130,7 @@ Public Class ConfigImportTests
         Dim cols As New DataTable
         For Each c In {"description", "code", "type", "idx", "ColumnType"} : cols.Columns.Add(c) : Next
         cols.Rows.Add("Account", "A", "int", "1", "N")
-        Dim byBook As CLS_EXCEL_IMPORT_CNF = Nothing, byTemplate As CLS_EXCEL_IMPORT_CNF = Nothing, all As CLS_EXCEL_IMPORT_LIST = Nothing, layout As DataTable = Nothing
+        Dim byBook As CLS_EXCEL_IMPORT_CNF = Nothing, byTemplate As CLS_EXCEL_IMPORT_CNF = Nothing, all As CLS_EXCEL_IMPORT_LIST = Nothing, layout As DataTable = Nothing, replaced As DataTable = Nothing
         Dim msgs = Dialogs.Answering(Sub()
                                          cnf.saveConf()
                                          cnf.saveConf()
@@ -140,6 +139,7 @@ Public Class ConfigImportTests
                                          all = New CLS_EXCEL_IMPORT_LIST
                                          layout = CLS_EXCEL_IMPORT_CNF.getConfigInfo(705)
                                          Assert.Equal(0, CLS_EXCEL_IMPORT_CNF.replaceConfigInfo(705, cols))
+                                         replaced = CLS_EXCEL_IMPORT_CNF.getConfigInfo(705)
                                      End Sub)
         Assert.Empty(msgs)
         Assert.Equal({"7", "Sheet1", "Q1's", "q1.xlsx", "X,,X", "Account,Note,Amount", "int,text,money", "0,2"},
@@ -151,6 +151,7 @@ Public Class ConfigImportTests
         Assert.Equal({"7|Q1's|3", "8|Imported|2"}, all.list.Select(Function(c) c.bookCode & "|" & c.BookName & "|" & c.ColumnName.Length).OrderBy(Function(s) s).ToArray())
         Assert.Equal({"9|Sales|A|Account|1", "9|Sales|B|Amount|2"}, Rows(layout, "topicCode", "topicDescription", "column_code", "column_description", "idx"))
         Assert.Equal({"A|Account|int|1|N"}, Rows(db.Query("select * from m_bk_tp_columns where templateCode = 705"), "code", "description", "type", "idx", "ColumnType"))
+        Assert.Equal({"9|Sales|A|Account|1"}, Rows(replaced, "topicCode", "topicDescription", "column_code", "column_description", "idx"))
         Assert.Equal({"2", "1"}, Rows(CLS_EXCEL_IMPORT_LIST.getAllBookList(), "code"))
         Assert.Equal({"705|Own"}, Rows(CLS_EXCEL_IMPORT_LIST.getAllTemplatesList(), "code", "description"))
         Assert.Equal({"706|Common"}, Rows(CLS_EXCEL_IMPORT_LIST.getAllCommonTemplatesList(), "code", "description"))

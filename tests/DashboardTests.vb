@@ -45,20 +45,20 @@ Public Class DashboardTests
         Assert.False(r) : Assert.StartsWith("396786573: 396819883Incorrect syntax near '3968201053968202237", Assert.Single(m))
         m = Dialogs.Answering(Sub() r = t.getDashBoardPresentation())
         Assert.Null(r) : Assert.StartsWith("396784139: 396819690", Assert.Single(m))
-        t.ARCHIVOCONFIGURACION = "CFG_J10"
+        t.ARCHIVOCONFIGURACION = "CFG_VENTAS"
         m = Dialogs.Answering(Sub() r = t.getDashBoardPresentation(New DataSet, New DataSet, New DataTable))
         Assert.Null(r) : Assert.Equal(2, m.Count) : Assert.Contains("near '396755453'", m(0)) : Assert.StartsWith("396784139: 396819690", m(1))
-        m = Dialogs.Answering(Sub() r = CLS_TABLEROCONTROL.CreateDashBoardBaseSP(Nothing, Nothing, Nothing, "TAB_ENC_X", "CFG_J10", "SP_J10"))
+        m = Dialogs.Answering(Sub() r = CLS_TABLEROCONTROL.CreateDashBoardBaseSP(Nothing, Nothing, Nothing, "TAB_ENC_X", "CFG_VENTAS", "SP_VENTAS"))
         Assert.Equal(-1, r) : Assert.StartsWith("396784139: 396795385", Assert.Single(m))
-        m = Dialogs.Answering(Sub() r = CLS_TABLEROCONTROL.CreateDashBoardBaseSP(New DataTable, New DataTable, New DataTable, "TAB_ENC_X", "CFG_J10", "SP_J10"))
+        m = Dialogs.Answering(Sub() r = CLS_TABLEROCONTROL.CreateDashBoardBaseSP(New DataTable, New DataTable, New DataTable, "TAB_ENC_X", "CFG_VENTAS", "SP_VENTAS"))
         Assert.Equal(-1, r) : Assert.Contains("Cannot find column 396781138", Assert.Single(m))
         m = Dialogs.Answering(Sub() r = CLS_TABLEROCONTROL.generateExcelFile(7))
         Assert.False(r) : Assert.Equal(3, m.Count) : Assert.StartsWith("396784139: 396819690", m(2))
         Dim sql As String = Nothing
         m = Logged(Sub() r = CLS_TABLEROCONTROL.validateDashBoardName(" Ventas "), sql)
         Assert.False(r) : Assert.Contains("396796737", Assert.Single(m)) : Assert.Contains("[batch] 396796903Ventas396796708", sql)
-        m = Logged(Sub() r = CLS_TABLEROCONTROL.validateDashBoardConfigFileName("CFG_J10"), sql)
-        Assert.False(r) : Assert.Contains("396796354", Assert.Single(m)) : Assert.Contains("[batch] 396796549CFG_J10396796618CFG_J10396796490CFG_J10396796317", sql)
+        m = Logged(Sub() r = CLS_TABLEROCONTROL.validateDashBoardConfigFileName("CFG_VENTAS"), sql)
+        Assert.False(r) : Assert.Contains("396796354", Assert.Single(m)) : Assert.Contains("[batch] 396796549CFG_VENTAS396796618CFG_VENTAS396796490CFG_VENTAS396796317", sql)
         Dim blank As New CLS_TABLEROCONTROL(7)
         m = Dialogs.Answering(Sub() r = blank.Insert())
         Assert.Equal(0, r) : Assert.StartsWith("396784139: 396811307", Assert.Single(m))
@@ -69,13 +69,13 @@ Public Class DashboardTests
 
     <Fact>
     Public Sub StoredProcedureRowsOrNothingWhenMissing()
-        db.Server.Execute("CREATE PROCEDURE j10_dos_filas AS SELECT 1 AS N, 'uno' AS T UNION ALL SELECT 2, 'dos'")
+        db.Server.Execute("CREATE PROCEDURE test_two_rows AS SELECT 1 AS N, 'uno' AS T UNION ALL SELECT 2, 'dos'")
         Dim dt As DataTable = Nothing
-        Assert.Empty(Dialogs.Answering(Sub() dt = CLS_TABLEROCONTROL.GetTablefromStoredProcedure("j10_dos_filas")))
+        Assert.Empty(Dialogs.Answering(Sub() dt = CLS_TABLEROCONTROL.GetTablefromStoredProcedure("test_two_rows")))
         Assert.Equal({"1 uno", "2 dos"}, dt.Rows.Cast(Of DataRow).Select(Function(x) x("N") & " " & x("T")).ToArray())
-        Dim m = Dialogs.Answering(Sub() dt = CLS_TABLEROCONTROL.GetTablefromStoredProcedure("j10_no_existe"))
+        Dim m = Dialogs.Answering(Sub() dt = CLS_TABLEROCONTROL.GetTablefromStoredProcedure("test_missing_procedure"))
         Assert.Null(dt)
-        Assert.Contains("396791602Could not find stored procedure 'j10_no_existe'", Assert.Single(m))
+        Assert.Contains("396791602Could not find stored procedure 'test_missing_procedure'", Assert.Single(m))
     End Sub
 
     <Fact>
@@ -97,7 +97,7 @@ Public Class DashboardTests
                         Try
                             cfg.Text = ""
                             Dialogs.Find(Of Button)(f, "BtnCopiarTablero").PerformClick()
-                            cfg.Text = "CFG_J10 " : nom.Text = " Tablero J10 "
+                            cfg.Text = "CFG_VENTAS " : nom.Text = " Tablero Ventas "
                             Dialogs.Find(Of Button)(f, "BtnCopiarTablero").PerformClick()
                             filled.Add(f.Visible & "/" & dlg.SELECCIONOK)
                         Finally
@@ -116,7 +116,7 @@ Public Class DashboardTests
         Assert.Contains("396796737", m(2))
         Assert.Contains("El Nombre de la Configuración del tablero debe tener", m(3))
         Assert.False(dlg.SELECCIONOK)
-        Assert.Equal({"[batch] 396796903Tablero J10396796708"}, sql.Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith("[batch]")).ToArray())
+        Assert.Equal({"[batch] 396796903Tablero Ventas396796708"}, sql.Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith("[batch]")).ToArray())
     End Sub
 
     <Fact>
@@ -126,7 +126,7 @@ Public Class DashboardTests
         table.Columns.Add("Importe", GetType(Double))
         table.Rows.Add("Ventas", 1500.5)
         table.Rows.Add("Costos", -320.0)
-        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "j10_" & Guid.NewGuid.ToString("N"))
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "dashboard_excel_" & Guid.NewGuid.ToString("N"))
         Assert.Equal(2, CLS_Excel.Save2ExcelFile(table, path))
         Using fs = IO.File.OpenRead(path & ".xlsx")
             Dim sheet = New XSSFWorkbook(fs).GetSheet("Tablero")

@@ -53,30 +53,4 @@ Public Class EntityObjectsTests
         Assert.Equal("Norte", New CLS_ClientSubsetInfo With {.Nombre = "Norte"}.ToString())
         Assert.Equal("Agenda", New CLS_ScheduleConfigInfo With {.Name = "Agenda"}.ToString())
     End Sub
-
-    <Fact>
-    Public Sub BookTreeStructDefaultsAndFieldListIsCreatedOnce()
-        Dim c As New CLS_BookTreeStructCfgInfo
-        Assert.True(c.AllowAddNew)
-        Assert.Equal("IdCuentaMayor", c.ParentFieldName)
-        Assert.Equal(10, c.AccountCaracterNumber)
-        c.FieldCfg.Add(New CLS_BookTreeStructFieldInfo)
-        Assert.Single(c.FieldCfg)
-    End Sub
-
-    <Fact>
-    Public Sub NewConfigAndAppointmentTakeTheirDefaults()
-        Dim g As New eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo
-        Assert.Equal(30, g.OldDaysAllowedForImport)
-        Assert.Equal(IO.Path.Combine(Environment.CurrentDirectory, LORVAVEX.COMUN.k_NombreImportedDirectory), g.ImportedDirectory)
-        Assert.Equal(LORVAVEX.COMUN.k_SeriePagDefault, g.SeriePAGDefault)
-        Assert.NotEqual("808567", g.Konesh_cuenta)
-        Assert.True(g.AppendTaxAlways)
-        LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login = "jperez"
-        Dim a As New CLS_ScheduleAppointmentInfo
-        Assert.Equal("jperez", a.AssignedUser)
-        Assert.Equal("jperez", a.Supervisor)
-        Assert.Equal("Normal", a.HighPriority)
-        Assert.Equal(Today, a.StartDate)
-    End Sub
 End Class

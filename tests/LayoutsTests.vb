@@ -21,8 +21,10 @@ Public Class LayoutsTests
                       "ATTACH_ORIGINAL_NAME|varchar(100)||True|False|"}, Cols(ds.Tables("AttachDataTable")))
         Assert.Equal({"USERS_EBOOKS_ID|NUMBER||False|True|", "USER_ID|STRING||True|False|", "START_DATE|DATE||True|False|", "|||True|False|",
                       "|||True|False|", "|STRING||True|False|", "END_DATE|DATE||True|False|"}, Cols(ds.Tables("TBL_USERS_EBOOKS")))
-        Assert.Equal({"idpublication|int||False|True|", "type_doc|json||True|False|", "tb_json|int||True|False|", "datatable|boolean|0|True|False|"},
+        ' The Global.St* strings are hidden: gen_docs, t_publication and gen_docs_tables carry their tokens where those texts stand.
+        Assert.Equal({"idpublication|int||False|True|", "type_doc|json||True|False|", "tb_json|int||True|False|", "datatable|boolean|St105|True|False|"},
                      Cols(ds.Tables("gen_docs_tables")))
+        Assert.Equal("idpub|int||True|False|St98", Cols(ds.Tables("t_publication"))(1))
         Assert.Equal("VERSION|int|1|True|False|isnull(VERSION, 1)", Cols(ds.Tables("DEFAULT_TABLE"))(30))
         Assert.Equal(1, ds.Tables("PartsDataTable").Select("FieldName = 'EBOOK_ID'").Length)
     End Sub

@@ -31,7 +31,7 @@ Public Class ReportsWorkspaceTests
     Private Shared Sub Answer(form As Form, ParamArray values As String())
         Dim r = Rows(form)
         For i = 0 To values.Length - 1
-            Dialogs.Find(Of TextBox)(r(i), "txtFiltro").Text = values(i)
+            If r(i).dtpFiltro.Visible Then r(i).dtpFiltro.Value = Date.Parse(values(i), Globalization.CultureInfo.InvariantCulture) Else Dialogs.Find(Of TextBox)(r(i), "txtFiltro").Text = values(i)
         Next
         Dialogs.Find(Of Button)(form, "btnAceptar").PerformClick()
     End Sub
@@ -70,6 +70,7 @@ Public Class ReportsWorkspaceTests
         Assert.Equal(1, loaded.deletelog())
         Assert.Null(CLS_Reportes.findByWS(9101))
         Assert.Equal({"Sistema: No existe la consulta del reporte."}, Dialogs.Answering(Sub() rep = New CLS_Reportes(id)).Select(Function(m) m.Trim))
+        Assert.Equal(0, New CLS_Reportes With {.Id = 9999, .Nombre = "NO_ESTA", .Cadena = "LIBR 3", .SentenciaSql = "SELECT 1"}.Save())
     End Sub
 
     <Fact>
@@ -146,22 +147,23 @@ Public Class ReportsWorkspaceTests
     Public Sub BlockWorkspaceTableIsRebuiltFromItsQueryWithFiltersAndReplacedBooks()
         For Each t In {"SRC_2025", "SRC_2026"}
             db.Query("CREATE TABLE " & t & " (CVE_DOC INT, CONS INT, BG INT, CVE_BLOQ INT, FOL_ACT INT, BG_IMPORT INT, ULT_PASW INT, ULT_ACC DATETIME, AUTHOR_UPDATE VARCHAR(10), Zona VARCHAR(10), Importe INT)")
-            db.Query("INSERT INTO " & t & " (CVE_DOC, CONS, CVE_BLOQ, Zona, Importe) VALUES (2, 50003, 4, 'n', " & t.Substring(4) & "), (2, 4, 4, 's', 1)")
+            db.Query("INSERT INTO " & t & " (CVE_DOC, CONS, CVE_BLOQ, Zona, Importe, ULT_ACC) VALUES (2, 50003, 4, 'n', " & t.Substring(4) & ", '2023-06-01'), (2, 4, 4, 's', 1, '2023-06-01'), (2, 50004, 4, 'n', 100, '2030-01-01')")
         Next
         db.Query("CREATE TABLE ELB_WSL (CVE_DOC INT, CONS INT, BG INT, CVE_BLOQ INT, FOL_ACT INT, BG_IMPORT INT, ULT_PASW INT, ULT_ACC DATETIME, AUTHOR_UPDATE VARCHAR(10), Zona VARCHAR(10), Importe INT)")
-        db.Query("CREATE PROCEDURE eBookmisProcess77 AS SELECT '@ZONA' AS VARIABLE, 'Zona' AS DESCRIPCION, '=' AS COMPARATIVO, 'TX' AS TIPO_DATO, '' AS TABLADATO, 'Zona' AS CAMPO, 'S' AS DEFVALUE")
-        Dim id = NewBlock("WS_LIBRO", "WSL", ", TAB_ENC, AREA_TRABAJO, cve_campo, ReportEncrypt", ", 'SRC_2025', 'SELECT * FROM SRC_2025 WHERE Zona = @ZONA', 77, 1")
+        db.Query("CREATE PROCEDURE eBookmisProcess77 AS SELECT '@ZONA' AS VARIABLE, 'Zona' AS DESCRIPCION, '=' AS COMPARATIVO, 'TX' AS TIPO_DATO, '' AS TABLADATO, 'Zona' AS CAMPO, 'S' AS DEFVALUE UNION ALL SELECT '@HASTA', 'Hasta', '<=', 'F', '', 'ULT_ACC', ''")
+        Dim id = NewBlock("WS_LIBRO", "WSL", ", TAB_ENC, AREA_TRABAJO, cve_campo, ReportEncrypt", ", 'SRC_2025', 'SELECT * FROM SRC_2025 WHERE Zona = @ZONA AND ULT_ACC <= %%%@HASTA%%%', 77, 1")
         db.Query("CREATE VIEW eLbMisProcess" & id & " AS SELECT Zona, SUM(Importe) AS Total, MAX(CONS) AS Cons, MAX(ULT_PASW) AS Libro, MAX(CVE_DOC) AS Doc, MAX(AUTHOR_UPDATE) AS Autor FROM ELB_WSL GROUP BY Zona")
         Dim block As New CLS_BLOQUE(id)
 
         Assert.Empty(Dialogs.Answering(Sub() block.refreshWorkSpace(True),
                                        Sub(f)
-                                           If TypeOf f Is frmRemplaceBooksinWS Then Answer(f, "SRC_2026") Else Answer(f, "n")
+                                           If TypeOf f Is frmRemplaceBooksinWS Then Answer(f, "SRC_2026") Else Answer(f, "n", "06/30/2023")
                                        End Sub))
         Dim report = block.getWorkSpaceReportTable()
         Assert.Equal({"n", 2026, 3, id, 7, "TST"}, report.Rows.Cast(Of DataRow).Single().ItemArray.Select(Function(v) If(TypeOf v Is String, v, CInt(v))))
 
-        Assert.Empty(Dialogs.Answering(Sub() block.refreshWorkSpace(), Sub(f) Answer(f, "n")))
+        ' The date answered is written month first ('06/30/2023') and compared with the datetime column: the 2030 row stays out.
+        Assert.Empty(Dialogs.Answering(Sub() block.refreshWorkSpace(), Sub(f) Answer(f, "n", "06/30/2023")))
         Assert.Equal(2025, CInt(block.getWorkSpaceReportTable().Rows.Cast(Of DataRow).Single()("Total")))
     End Sub
 

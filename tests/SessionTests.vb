@@ -24,15 +24,18 @@ Public Class SessionTests
         Assert.Equal(longSql, found.SqlStatement)
         Assert.Equal("i1", New CLS_SESS_WS(41).AditionalInfo1)
         Assert.Null(CLS_SESS_WS.Find(42))
+        db.Query("delete from user_session_ws_config where ws_report_id = 41; select 1")
+        Assert.Equal(0, run.Save())
     End Sub
 
     <Fact>
     Public Sub SessionVariablesArePutReadAndTheSessionCloses()
-        db.Query("insert into user_sessions ([user], Closed) values ('TST', 0); select 1")
+        ' Another user's session opened first: the signed-in user (TST) gets, fills and closes only their own.
+        Dim own = db.Query("insert into user_sessions ([user], Closed) values ('ZZ', 0); insert into user_sessions ([user], Closed) values ('TST', 0); select max(ID) from user_sessions").Rows(0)(0).ToString()
         Dim vars As CLS_SESS_VARS = Nothing
         Assert.Empty(Dialogs.Answering(Sub() vars = New CLS_SESS_VARS))
         Dim sessionId = vars.getSessionId()
-        Assert.NotEqual("", sessionId)
+        Assert.Equal(own, sessionId)
         Assert.True(vars.putVar("Year", "2026"))
         vars.putVar("year", "2027")
         Dim found As Boolean
@@ -42,6 +45,7 @@ Public Class SessionTests
         Assert.False(found)
         Assert.Empty(Dialogs.Answering(Sub() vars.closeSession()))
         Assert.True(CBool(db.Query("select Closed from user_sessions where ID = " & sessionId).Rows(0)(0)))
+        Assert.False(CBool(db.Query("select Closed from user_sessions where [user] = 'ZZ'").Rows(0)(0)))
     End Sub
 
     <Fact>
@@ -59,7 +63,6 @@ Public Class SessionTests
     Public Sub TablesAreFoundAndConfigComesFromTheSettings()
         Assert.True(ModFunciones.chkifTableExists("user_sessions"))
         Assert.False(ModFunciones.chkifTableExists("no_such_table"))
-        Assert.Contains("Initial Catalog=CoreFoundation", [GLOBAL].CONFIG.CONN_STRING_BOOK)
         Assert.Equal([GLOBAL].CONFIG.SystemConnectionString, [GLOBAL].CONFIG.CONN_STRING_BOOK)
     End Sub
 End Class

@@ -24,24 +24,24 @@ Public Class TemplatesTests
         Dim id = tpl.Save()
         Assert.True(id > 0)
         Assert.Equal(id, tpl.CVE_DOC)
-        tpl.DESC_DOC = "Ventas 2026"
+        tpl.DESC_DOC = "Notas de crédito"
         tpl.ALTO_PNLENC = 320
         Assert.Equal(0, tpl.Save())
         Assert.Equal("General", CStr(Scalar("select PageName from TEMPLATEPAGES where TemplateId = " & id)))
         Assert.Equal(1, CInt(Scalar("select count(*) from TEMPLATEPAGES where TemplateId = " & id)))
 
         Dim loaded As New CLS_PLANTILLA(id)
-        Assert.Equal({"Ventas 2026", "320", "A", "tester"}, {loaded.DESC_DOC, CStr(loaded.ALTO_PNLENC), CStr(loaded.ESTATUS), loaded.ULT_PASW})
+        Assert.Equal({"Notas de crédito", "320", "A", "tester"}, {loaded.DESC_DOC, CStr(loaded.ALTO_PNLENC), CStr(loaded.ESTATUS), loaded.ULT_PASW})
         Assert.Equal(1, CLS_PLANTILLA.getTemplateConf(id).Rows.Count)
-        Assert.Contains("Ventas 2026", CLS_PLANTILLA.GetAllPlantillas().Rows.Cast(Of DataRow).Select(Function(r) CStr(r("template_desc"))))
-        Assert.Contains("Ventas 2026", CLS_PLANTILLA.GetAllDescPlantillas().Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
-        Assert.True(CLS_PLANTILLA.chkIfTemplateExists("VENTAS 2026"))
-        Assert.False(CLS_PLANTILLA.chkIfTemplateExists("VENTAS"))
+        Assert.Contains("Notas de crédito", CLS_PLANTILLA.GetAllPlantillas().Rows.Cast(Of DataRow).Select(Function(r) CStr(r("template_desc"))))
+        Assert.Contains("Notas de crédito", CLS_PLANTILLA.GetAllDescPlantillas().Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Assert.True(CLS_PLANTILLA.chkIfTemplateExists("NOTAS DE CRÉDITO"))
+        Assert.False(CLS_PLANTILLA.chkIfTemplateExists("NOTAS"))
 
         Dim deleted As Integer
         Dialogs.Answering(Sub() deleted = loaded.deletelog())
         Assert.Equal(1, deleted)
-        Assert.False(CLS_PLANTILLA.chkIfTemplateExists("VENTAS 2026"))
+        Assert.False(CLS_PLANTILLA.chkIfTemplateExists("NOTAS DE CRÉDITO"))
     End Sub
 
     <Fact>
@@ -82,7 +82,6 @@ Public Class TemplatesTests
 
     <Fact>
     Public Sub FieldHelpIsSavedReadAndLookedUpInItsTable()
-        db.Query("IF OBJECT_ID('TAB_EST') IS NULL CREATE TABLE TAB_EST (Tab_id INT IDENTITY(1,1) PRIMARY KEY, Descrip VARCHAR(100), TabNom VARCHAR(128), Campo1 VARCHAR(128))")
         db.Query("CREATE TABLE TEST_COLORES (CODIGO VARCHAR(10)); INSERT INTO TEST_COLORES (CODIGO) VALUES ('ROJO')")
         Dim tabId = CInt(Scalar("INSERT INTO TAB_EST (Descrip, TabNom, Campo1) VALUES ('Colores', 'TEST_COLORES', 'CODIGO'); SELECT SCOPE_IDENTITY()"))
         Assert.True(CLS_PLANTILLA.SaveHelpConf(5, "COLOR", tabId + 100))

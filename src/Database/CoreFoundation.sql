@@ -201,6 +201,11 @@ GO
 INSERT INTO [Config] ([ConfigName], [ConfigValue]) VALUES ('tabla_config', 'BookPromptConfig')
 INSERT INTO [Config] ([ConfigName], [ConfigValue]) VALUES ('BookReportVariables', 'BookReportVariables')
 GO
+-- The prompt-configuration book: its area's TAB_ENC is the prompt table, and hdr0000 holds its block's id.
+INSERT INTO [BLOQUES_AREAS] ([CVE_AREA_BLOQUE], [TAB_ENC], [TAB_DET]) VALUES (1, 'BookPromptConfig', '')
+INSERT INTO [BLOQUES] ([DES_BLOQ], [AREA]) VALUES ('Configuracion de preguntas', 1)
+INSERT INTO [hdr0000] ([bookId]) SELECT [CVE_BLOQ] FROM [BLOQUES] WHERE [AREA] = 1
+GO
 CREATE TABLE [BookConfiguration] (
     [Code] INT IDENTITY(1,1) PRIMARY KEY,
     [bookCode] INT,

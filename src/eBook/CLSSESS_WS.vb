@@ -26,7 +26,7 @@ Public Class CLS_SESS_VARS
     End Sub
     Private Sub loadSessionId()
         Try
-            Dim _sessionid As String = SqlHelper.ExecuteScalar("select id from [user_sessions] ['y_" & [GLOBAL].gUsuario.Iniciales & "'] where closed=0", ConnectionString)
+            Dim _sessionid As String = SqlHelper.ExecuteScalar("select id from [user_sessions] where [user]='" & [GLOBAL].gUsuario.Iniciales & "' and closed=0", ConnectionString)
             If IsNumeric(_sessionid) = True Then
                 Me.SESSIONID = _sessionid
             End If
@@ -221,7 +221,7 @@ Public Class CLS_SESS_WS
                      "info_2='" & ModFunciones.sqlEscape(Me.AditionalInfo2) & "'," & _
                      "info_3='" & ModFunciones.sqlEscape(Me.AditionalInfo3) & "'" & _
                      " where ws_report_id=" & Me.WSReport_Id & " and [user]='" & [GLOBAL].gUsuario.Iniciales & "'" & _
-                     " SELECT " & Me.Id, [GLOBAL].CONFIG.CONN_STRING_BOOK)
+                     " SELECT Id FROM [user_session_ws_config] where ws_report_id=" & Me.WSReport_Id & " and [user]='" & [GLOBAL].gUsuario.Iniciales & "'", [GLOBAL].CONFIG.CONN_STRING_BOOK)
                 Return (id)
             End If
         Catch ex As Exception

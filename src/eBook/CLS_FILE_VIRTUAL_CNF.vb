@@ -76,12 +76,16 @@ Namespace eBook
                     ReDim IncludeColumn(cantidad - 1)
                     ReDim ColumnName(cantidad - 1)
                     ReDim ColumnType(cantidad - 1)
+                    ReDim KeyColumn(cantidad - 1)
+                    ReDim OriginalName(cantidad - 1)
 
                     For i = 1 To cantidad
 
                         IncludeColumn(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.INCLUDE_COLUMN)
                         ColumnName(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.COLUMN_NAME)
                         ColumnType(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.COLUMN_TYPE)
+                        KeyColumn(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.KEY_COLUMN).ToString
+                        OriginalName(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.ORIGINAL_COLUMN).ToString
                     Next
 
                     ' ColumnCode keeps the zero-based positions of the columns whose include flag
@@ -160,12 +164,16 @@ Namespace eBook
                     ReDim IncludeColumn(cantidad - 1)
                     ReDim ColumnName(cantidad - 1)
                     ReDim ColumnType(cantidad - 1)
+                    ReDim KeyColumn(cantidad - 1)
+                    ReDim OriginalName(cantidad - 1)
 
                     For i = 1 To cantidad
 
                         IncludeColumn(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.INCLUDE_COLUMN)
                         ColumnName(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.COLUMN_NAME)
                         ColumnType(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.COLUMN_TYPE)
+                        KeyColumn(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.KEY_COLUMN).ToString
+                        OriginalName(i - 1) = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(i - 1).Item(CONSTANTS.COLUMN_NAME.ORIGINAL_COLUMN).ToString
                     Next
 
 
@@ -382,17 +390,15 @@ Namespace eBook
             ' configuration.
             Try
                 If IsNothing(dt) Then Return -1
-                Dim sentence As String = "DELETE FROM BookConfiguration WHERE Templatecode=" & templateId & vbCrLf
+                Dim sentence As String = "DECLARE @bookCode INT = (SELECT isnull(max(bookCode), 0) + 1 FROM BookConfiguration)" & vbCrLf & "DELETE FROM BookConfiguration WHERE Templatecode=" & templateId & vbCrLf
                 ' The worksheet name, key column and original column are not in this list, so the
                 ' new rows take the table's defaults for them.
                 Dim deleteInsert As String = "INSERT INTO BookConfiguration([bookCode],[Templatecode],[bookName],[lastImportedDate],[lastFileImported],[incCol],[colNAme],[type]) VALUES"
                 Dim n As Integer
                 For n = 1 To dt.Rows.Count
-                    ' max(bookCode)+1 is evaluated when each INSERT runs and sees the rows
-                    ' inserted before it. Each row gets its own number: if the max is 7, three
-                    ' rows get 8, 9 and 10. If the table is empty at that point, max is NULL and
-                    ' bookCode is stored as NULL.
-                    sentence &= deleteInsert & "((SELECT  max(bookCode)+1 From BookConfiguration)," & templateId & ",'" &
+                    ' Every row of one call gets the same bookCode, max(bookCode)+1 taken once
+                    ' before the rows (1 on an empty table).
+                    sentence &= deleteInsert & "(@bookCode," & templateId & ",'" &
                         SqlText(dt.Rows(n - 1).Item("bookName").ToString.Trim) & "',getdate(), '" &
                         SqlText(dt.Rows(n - 1).Item("lastFileImported").ToString.Trim) & "','" &
                         SqlText(dt.Rows(n - 1).Item("incCol").ToString.Trim) & "','" &

@@ -201,7 +201,7 @@ Namespace eBook
                     strR1 = Mid(SentenciaSql, 1, 4000)
                     strR2 = Mid(SentenciaSql, 4001, 4000)
                     strR3 = Mid(SentenciaSql, 8001, 4000)
-                    Return SqlHelper.ExecuteScalar("UPDATE " & My.Resources.TABLA_CONSULTAS & " SET SQL_CONSULTA1 = '" & Replace(strQ1, "'", "''") & "', SQL_CONSULTA2 = '" & Replace(strQ2, "'", "''") & "', SQL_CONSULTA3 = '" & Replace(strQ3, "'", "''") & "', reporte1= '" & Replace(strR1, "'", "''") & "', reporte2='" & Replace(strR2, "'", "''") & "', reporte3='" & Replace(strR3, "'", "''") & "' WHERE id = " & _id & " SELECT " & _id, CONFIG.CONN_STRING_BOOK)
+                    Return SqlHelper.ExecuteScalar("UPDATE " & My.Resources.TABLA_CONSULTAS & " SET SQL_CONSULTA1 = '" & Replace(strQ1, "'", "''") & "', SQL_CONSULTA2 = '" & Replace(strQ2, "'", "''") & "', SQL_CONSULTA3 = '" & Replace(strQ3, "'", "''") & "', reporte1= '" & Replace(strR1, "'", "''") & "', reporte2='" & Replace(strR2, "'", "''") & "', reporte3='" & Replace(strR3, "'", "''") & "' WHERE id = " & _id & " SELECT id FROM " & My.Resources.TABLA_CONSULTAS & " WHERE id = " & _id, CONFIG.CONN_STRING_BOOK)
                 End If
             Catch ex As Exception
                 MessageBox.Show(My.Resources.ERR_STORE + ex.TargetSite.Name + My.Resources.CAUSA + ex.Message, My.Resources.EXCEPTION, MessageBoxButtons.OK, MessageBoxIcon.Error)

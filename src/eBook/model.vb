@@ -213,7 +213,7 @@ Public Class CLS_EXCEL_IMPORT_CNF
             Dim querystring = "Delete from m_bk_tp_columns where templateCode=" & templateId & vbCrLf
             Dim goLine = "go" & vbCrLf
             For i As Integer = 1 To dt.Rows.Count
-                querystring &= goLine & "insert into  m_bk_tp_columns (templateCode, description,code, type, idx, ColumnType ) values (" & templateId & ",'" & dt.Rows(i - 1)("description").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("code").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("type").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("idx").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("ColumnType").ToString.Trim.Replace("'", "''") & "')" & vbCrLf
+                querystring &= goLine & "insert into  m_bk_tp_columns (templateCode, topicCode, description,code, type, idx, ColumnType ) values (" & templateId & ",(select topicCode from m_bk_tp_templates where code = " & templateId & "),'" & dt.Rows(i - 1)("description").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("code").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("type").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("idx").ToString.Trim.Replace("'", "''") & "','" & dt.Rows(i - 1)("ColumnType").ToString.Trim.Replace("'", "''") & "')" & vbCrLf
             Next
             LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(querystring, LORVAVEX.PROCNASA.GLOBAL.CONFIG.CONN_STRING_BOOK)
             Return 0

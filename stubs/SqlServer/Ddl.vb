@@ -223,7 +223,7 @@ Namespace SqlServerStandIn
                 Return o
             End If
             If typeName <> "" Then o.Add(Tok.Word(typeName))
-            Dim collate As String = If(TypeMap.Family(typeName) = "str" AndAlso typeName <> "", "NOCASE", Nothing)
+            Dim collate As String = If(TypeMap.Family(typeName) = "str" AndAlso typeName <> "", "NOCASE", If(TypeMap.Family(typeName) = "date", "tsql_date", Nothing))
             Dim hasDefault = False, notNullAt = -1
             While j < d.Count
                 Dim t = d(j)

@@ -407,6 +407,12 @@ Namespace SqlServerStandIn
                     Return Fn.DatePart("month", a(0), False)
                 Case "day"
                     Return Fn.DatePart("day", a(0), False)
+                Case "upper"
+                    If Fn.IsNull(a(0)) Then Return DBNull.Value
+                    Return Fn.ToText(a(0)).ToUpperInvariant()
+                Case "lower"
+                    If Fn.IsNull(a(0)) Then Return DBNull.Value
+                    Return Fn.ToText(a(0)).ToLowerInvariant()
                 Case "replicate"
                     If Fn.IsNull(a(0)) OrElse Fn.IsNull(a(1)) Then Return DBNull.Value
                     Return String.Concat(Enumerable.Repeat(Fn.ToText(a(0)), Math.Max(0, CInt(Convert.ToDouble(a(1))))))
@@ -507,6 +513,8 @@ Namespace SqlServerStandIn
     <SqliteFunction(Name:="year", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnYear : Inherits TsqlFunction : End Class
     <SqliteFunction(Name:="month", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnMonth : Inherits TsqlFunction : End Class
     <SqliteFunction(Name:="day", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnDay : Inherits TsqlFunction : End Class
+    <SqliteFunction(Name:="upper", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnUpper : Inherits TsqlFunction : End Class
+    <SqliteFunction(Name:="lower", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnLower : Inherits TsqlFunction : End Class
     <SqliteFunction(Name:="replicate", Arguments:=2, FuncType:=FunctionType.Scalar)> Friend Class FnReplicate : Inherits TsqlFunction : End Class
     <SqliteFunction(Name:="space", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnSpace : Inherits TsqlFunction : End Class
     <SqliteFunction(Name:="reverse", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnReverse : Inherits TsqlFunction : End Class
@@ -536,6 +544,17 @@ Namespace SqlServerStandIn
     <SqliteFunction(Name:="tsql_type_len", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnTypeLen : Inherits TsqlFunction : End Class
     <SqliteFunction(Name:="tsql_type_prec", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnTypePrec : Inherits TsqlFunction : End Class
     <SqliteFunction(Name:="tsql_type_scale", Arguments:=1, FuncType:=FunctionType.Scalar)> Friend Class FnTypeScale : Inherits TsqlFunction : End Class
+
+    ''' <summary>The collation of the datetime columns: two texts that read as dates (month first, as SQL Server
+    ''' reads them under its default language) compare as those dates, so a column compares with '06/30/2023'.</summary>
+    <SqliteFunction(Name:="tsql_date", FuncType:=FunctionType.Collation)> Friend Class DateCollation
+        Inherits TsqlFunction
+        Public Overrides Function Compare(x As String, y As String) As Integer
+            Dim a, b As Date
+            If TypeMap.ParseDate(x, a) AndAlso TypeMap.ParseDate(y, b) Then Return Date.Compare(a, b)
+            Return String.CompareOrdinal(x, y)
+        End Function
+    End Class
 
     Friend Module FunctionRegistry
         Private done As Boolean
