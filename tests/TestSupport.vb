@@ -44,6 +44,19 @@ Public Class DatabaseFixture
         Return DataAccess.SqlHelper.ExecuteDatatable(sql, [GLOBAL].CONFIG.CONN_STRING_BOOK)
     End Function
 
+    ''' <summary>Runs work with the book connections pooled down to one that waits a second for its turn,
+    ''' so that a connection work leaves open makes its next connection fail. Gives back the messages shown.</summary>
+    Public Function OnOnePooledConnection(work As Action) As List(Of String)
+        Dim saved = [GLOBAL].CONFIG.CONN_STRING_BOOK
+        [GLOBAL].CONFIG.CONN_STRING_BOOK = saved.Replace("Pooling=false", "Pooling=true;Max Pool Size=1;Connect Timeout=1")
+        Try
+            Return Dialogs.Answering(work)
+        Finally
+            [GLOBAL].CONFIG.CONN_STRING_BOOK = saved
+            SqlClient.SqlConnection.ClearAllPools()
+        End Try
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Stop()
         IO.File.Delete(DatabaseFile)
