@@ -80,6 +80,21 @@ Public Class BlocksTests
     End Sub
 
     <Fact>
+    Public Sub BlockQueriesGiveTheirConnectionBack()
+        Dim id = NewBlock("Libro 560", 560)
+        db.Query("create table IMPORT_L1_" & id & " (cve_bloq int); select 1")
+        Dim found As New List(Of Object)
+        Assert.Empty(db.OnOnePooledConnection(
+            Sub()
+                Dim b As New CLS_BLOQUE(id)
+                found.AddRange({b.GetDescVistas().Rows.Count, b.GetCamposPlantilla().Rows.Count, b.GetBloquebyNombre("Libro 560"), b.GetPlantillabyNombre("Libro 560"),
+                                CLS_BLOQUE.GetAllDescBloques().Select("CVE_BLOQ = " & id).Length, CLS_BLOQUE.getInternalBookId("Libro 560"), CLS_BLOQUE.getTemplateFromBook(id),
+                                CLS_BLOQUE.getBooksInfo_from_CveDoc(560).Rows.Count, CLS_BLOQUE.getCveBloqfromTableName("IMPORT_L1_" & id), New CLS_BLOQUE(id).DES_BLOQ})
+            End Sub))
+        Assert.Equal(New Object() {0, 0, id, 560, 1, id, 560, 1, id, "Libro 560"}, found.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub TemplateFieldsAreDescribedBySection()
         Dim id = NewBlock("Libro 540", 540)
         Dim f = CInt(db.Query("insert into Campos (nom_tabla, nom_campo, descripcion, tipo_dato, campo_obligatorio, campo_plantilla, activo) values" &

@@ -141,6 +141,11 @@ Public Class ReportsWorkspaceTests
         Assert.Equal("MX 1", saved.ActualPrompts)
         Dim found As Boolean
         Assert.Equal("2026", New CLS_SESS_VARS(CStr(session)).getVar("@ANIO", found))
+
+        ' A scheme line with no row in the scheme book has no detail book: that is said, and nothing is rebuilt.
+        Dim msgs = Dialogs.Answering(Sub() ok = ws.ModifyTables(books, CStr(session), "MX", "2"), Sub(f) Answer(f, "2026"))
+        Assert.False(ok)
+        Assert.Equal(": No se definió el bloque de detalle para el workspace en cuestión", msgs(0).Trim)
     End Sub
 
     <Fact>
@@ -165,6 +170,11 @@ Public Class ReportsWorkspaceTests
         ' The date answered is written month first ('06/30/2023') and compared with the datetime column: the 2030 row stays out.
         Assert.Empty(Dialogs.Answering(Sub() block.refreshWorkSpace(), Sub(f) Answer(f, "n", "06/30/2023")))
         Assert.Equal(2025, CInt(block.getWorkSpaceReportTable().Rows.Cast(Of DataRow).Single()("Total")))
+
+        ' A query that names its columns, AUTHOR_UPDATE among them, runs as written.
+        db.Query("UPDATE BLOQUES SET AREA_TRABAJO = 'SELECT CVE_DOC, CONS, BG, CVE_BLOQ, FOL_ACT, BG_IMPORT, ULT_PASW, ULT_ACC, AUTHOR_UPDATE, Zona, Importe FROM SRC_2025 WHERE Zona = @ZONA' WHERE CVE_BLOQ = " & id)
+        Assert.Empty(Dialogs.Answering(Sub() block.refreshWorkSpace(), Sub(f) Answer(f, "s", "06/30/2023")))
+        Assert.Equal("s|1", String.Join("|", block.getWorkSpaceReportTable().Rows.Cast(Of DataRow).Single().ItemArray.Take(2)))
     End Sub
 
     <Fact>

@@ -422,6 +422,7 @@ Namespace eBook
         Public Sub GetDatosBloque(ByVal CVE_BLOQ As Integer)
             Dim dtbloq As New DataTable
             _cve_bloq = CVE_BLOQ
+            Dim _cnn As SqlConnection = Nothing
             Try
 
                 If _cve_bloq > 0 Then
@@ -440,7 +441,7 @@ Namespace eBook
                                     & "B.AREA = BA.CVE_AREA_BLOQUE " _
                                     & "WHERE B.CVE_BLOQ=" & _cve_bloq
 
-                    Dim _cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                    _cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                     _cnn.Open()
                     Dim cmd As New SqlCommand
                     cmd.Connection = _cnn
@@ -527,18 +528,21 @@ Namespace eBook
 
             Catch ex As Exception
                 MessageBox.Show("Error en " & ex.TargetSite.Name & ".| Detalle: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If _cnn IsNot Nothing Then _cnn.Close()
             End Try
 
         End Sub
 
         Public Function GetDescVistas() As DataTable
             Dim dtdescbloq As New DataTable
+            Dim _cnn As SqlConnection = Nothing
             Try
                 If _dtbloque IsNot Nothing AndAlso _dtbloque.Rows.Count > 0 Then
                     Dim idDoc As Integer = CVE_DOC
                     If idDoc > 0 Then
                         Dim strdesc As String = "SELECT * FROM DOCFS WHERE CVE_DOC =" & idDoc
-                        Dim _cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                        _cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                         _cnn.Open()
                         Dim cmd As New SqlCommand
                         cmd.Connection = _cnn
@@ -555,6 +559,8 @@ Namespace eBook
 
             Catch ex As Exception
                 MessageBox.Show("Error en " & ex.TargetSite.Name & ".| Detalle: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If _cnn IsNot Nothing Then _cnn.Close()
             End Try
             Return Nothing
         End Function
@@ -610,6 +616,7 @@ Namespace eBook
         ''' <remarks></remarks>
         Public Function GetTemplateAndFixedFields(ByVal includeFixedFields As Boolean) As DataTable
             Dim dtReturn As DataTable = Nothing
+            Dim _cnn As SqlConnection = Nothing
             Try
                 If _dtbloque IsNot Nothing AndAlso _dtbloque.Rows.Count > 0 Then
                     Dim datetabla As New DataTable("Campos_bloque")
@@ -715,7 +722,7 @@ Namespace eBook
                         datetabla.Rows.Add(dr)
                     End If
 
-                    Dim _cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                    _cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                     _cnn.Open()
                     Dim cmd As New SqlCommand
                     cmd.Connection = _cnn
@@ -806,6 +813,8 @@ Namespace eBook
 
             Catch ex As Exception
                 MessageBox.Show("Error en " & ex.TargetSite.Name & ".| Detalle: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If _cnn IsNot Nothing Then _cnn.Close()
             End Try
             Return dtReturn
         End Function
@@ -871,11 +880,12 @@ Namespace eBook
 
         Public Function GetBloquebyNombre(ByVal NomBloque As String) As Integer
             Dim dtTmp = New DataTable
+            Dim _cnn As SqlConnection = Nothing
             Try
                 If NomBloque.Trim <> String.Empty Then
                     Dim strTmp As String = "select * from bloques where DES_BLOQ = @NomBloque"
 
-                    Dim _cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                    _cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                     _cnn.Open()
                     Dim cmd As New SqlCommand
                     cmd.Connection = _cnn
@@ -894,16 +904,19 @@ Namespace eBook
 
             Catch ex As Exception
                 MessageBox.Show("Error en " & ex.TargetSite.Name & ".| Detalle: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If _cnn IsNot Nothing Then _cnn.Close()
             End Try
             Return Nothing
         End Function
 
         Public Function GetPlantillabyNombre(ByVal NomPlantilla As String) As Integer
             Dim dtTmp = New DataTable
+            Dim _cnn As SqlConnection = Nothing
             Try
                 Dim strTmp As String = "select * from bloques where des_bloq = @NomPlantilla"
 
-                Dim _cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                _cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 _cnn.Open()
                 Dim cmd As New SqlCommand
                 cmd.Connection = _cnn
@@ -921,6 +934,8 @@ Namespace eBook
 
             Catch ex As Exception
                 MessageBox.Show("Error en " & ex.TargetSite.Name & ".| Detalle: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If _cnn IsNot Nothing Then _cnn.Close()
             End Try
             Return Nothing
         End Function
@@ -943,6 +958,7 @@ Namespace eBook
         Public Sub refreshWorkSpace(ByVal BookReplacement As Boolean)
             Dim dao As New CLS_DATA(CONFIG.CONN_STRING_BOOK)
             Dim cmd As SqlCommand
+            Dim cnn As SqlConnection = Nothing
             Try
                 If Not es_AreaTrabajo Then Exit Sub
 
@@ -955,7 +971,7 @@ Namespace eBook
                 If (Not dtinfowork Is Nothing) AndAlso (dtinfowork.Rows.Count <> 0) Then
                     Application.DoEvents()
 
-                    _actualquery = Replace(dtinfowork.Rows(0)("AREA_TRABAJO").ToString.Trim & (IIf(dtinfowork.Rows(0)("WORKSPACE_QUERY").ToString.Trim <> String.Empty, dtinfowork.Rows(0)("WORKSPACE_QUERY").ToString.Trim, String.Empty)) & (IIf(dtinfowork.Rows(0)("SAVE_QUERY").ToString.Trim <> String.Empty, dtinfowork.Rows(0)("SAVE_QUERY").ToString.Trim, String.Empty)), "UPDATE", "'", 1, -1, CompareMethod.Binary)
+                    _actualquery = dtinfowork.Rows(0)("AREA_TRABAJO").ToString.Trim & (IIf(dtinfowork.Rows(0)("WORKSPACE_QUERY").ToString.Trim <> String.Empty, dtinfowork.Rows(0)("WORKSPACE_QUERY").ToString.Trim, String.Empty)) & (IIf(dtinfowork.Rows(0)("SAVE_QUERY").ToString.Trim <> String.Empty, dtinfowork.Rows(0)("SAVE_QUERY").ToString.Trim, String.Empty))
 
                     If BookReplacement Then
                         _Result = ModifyQuery(_actualquery, dtinfowork.Rows(0)("SAVE_QUERY").ToString().Trim, dtinfowork)
@@ -1009,7 +1025,7 @@ limpiar:
                     _strquery = "INSERT INTO ELB_" & TAB_ENC.Trim & " SELECT * FROM (" & Mid(_actualquery.Trim.ToUpper, 1, InStr(_actualquery.Trim.ToUpper, "WHERE") - 1) & ") tmp " & Mid(_actualquery.Trim.ToUpper, InStr(_actualquery.Trim.ToUpper, "WHERE")) & ";"
                     dtFoliosTmp.Clear()
                     Try
-                        Dim cnn As SqlConnection = New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                        cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                         cnn.Open()
                         cmd = New SqlCommand
                         cmd.Connection = cnn
@@ -1054,6 +1070,7 @@ limpiar:
             Catch ex As Exception
                 MessageBox.Show("Ocurrio un error al actualizar el area de trabajo del Bloque." & vbNewLine & "Error: " & ex.TargetSite.Name & ".| Detalle: " & ex.Message & vbNewLine & "Detalle: " & ex.StackTrace, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
+                If cnn IsNot Nothing Then cnn.Close()
                 Application.DoEvents()
             End Try
 
@@ -1082,11 +1099,12 @@ limpiar:
         Private Function existTable(TableName As String) As Boolean
             Dim dtTmp = New DataTable
             Dim _strQuery As String
+            Dim _cnn As SqlConnection = Nothing
             Try
                 If TableName.Trim <> String.Empty Then
                     _strQuery = "select * FROM sys.tables WHERE name=@name"
 
-                    Dim _cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                    _cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                     _cnn.Open()
                     Dim cmd As New SqlCommand
                     cmd.Connection = _cnn
@@ -1107,6 +1125,8 @@ limpiar:
                 End If
             Catch ex As Exception
                 MessageBox.Show("Error en " & ex.TargetSite.Name & ".| Detalle: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If _cnn IsNot Nothing Then _cnn.Close()
             End Try
 
         End Function
@@ -1180,11 +1200,15 @@ limpiar:
                                             If GetType(String).Equals(dtTmpCampo1.Columns(dClas.CAMPO1).DataType) OrElse GetType(Date).Equals(dtTmpCampo1.Columns(dClas.CAMPO1).DataType) Then
                                                 strwhere1 = " WHERE " & dClas.CAMPO1 & "='" & Replace(DatosC4, "'", "''") & "'"
                                             Else
-                                                strwhere1 = " WHERE " & dClas.CAMPO1 & "=" & DatosC4
+                                                strwhere1 = " WHERE " & dClas.CAMPO1 & "=@DatosC4"
                                             End If
                                         End If
 
-                                        Rows = SqlHelper.ExecuteDatatable(strQuery & strwhere1, CONFIG.CONN_STRING_BOOK)
+                                        Rows = New DataTable
+                                        Using adapter As New SqlDataAdapter(strQuery & strwhere1, CONFIG.CONN_STRING_BOOK)
+                                            adapter.SelectCommand.Parameters.AddWithValue("@DatosC4", DatosC4)
+                                            adapter.Fill(Rows)
+                                        End Using
                                         If Rows IsNot Nothing AndAlso Rows.Rows.Count > 0 Then
                                             CompleteDescription = CompleteDescription & IIf(CompleteDescription <> String.Empty, ". ", String.Empty)
                                             CompleteDescription = CompleteDescription & Rows.Rows(0)(dClas.CAMPO1)
@@ -1224,11 +1248,12 @@ limpiar:
         Public Shared Function GetAllDescBloques() As DataTable
             Dim dtResult = New DataTable
             Dim result As DataTable = Nothing
+            Dim _cnn As SqlConnection = Nothing
             Try
                 Dim strTmp As String = "SELECT CVE_BLOQ, DES_BLOQ " _
                                 & "FROM BLOQUES"
 
-                Dim _cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                _cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 _cnn.Open()
                 Dim cmd As New SqlCommand
                 cmd.Connection = _cnn
@@ -1241,6 +1266,8 @@ limpiar:
 
             Catch ex As Exception
                 MessageBox.Show("Error en " & ex.TargetSite.Name & ".| Detalle: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If _cnn IsNot Nothing Then _cnn.Close()
             End Try
             Return result
         End Function
@@ -1263,8 +1290,9 @@ limpiar:
             Dim strSELECT As String = "SELECT DES_BLOQ, CVE_BLOQ FROM BLOQUES WHERE DES_BLOQ = @bookName"
             Dim result As Integer
             Dim dtBloq As DataTable = New DataTable
+            Dim cnn As SqlConnection = Nothing
             Try
-                Dim cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 cnn.Open()
                 Dim cmd As New SqlCommand
                 cmd.Connection = cnn
@@ -1283,6 +1311,8 @@ limpiar:
             Catch ex2 As Exception
                 MessageBox.Show("Error en " & ex2.TargetSite.Name & ".| Detalle: " & ex2.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 result = -1
+            Finally
+                If cnn IsNot Nothing Then cnn.Close()
             End Try
 
             Return result
@@ -1297,8 +1327,9 @@ limpiar:
             Dim strSELECT As String = "SELECT * FROM BLOQUES WHERE CVE_BLOQ = " & bookCode & " and estatus ='A'"
             Dim result As Integer
             Dim dtBloq As DataTable = New DataTable
+            Dim cnn As SqlConnection = Nothing
             Try
-                Dim cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 cnn.Open()
                 Dim cmd As New SqlCommand
                 cmd.Connection = cnn
@@ -1316,6 +1347,8 @@ limpiar:
             Catch ex2 As Exception
                 MessageBox.Show("Error en " & ex2.TargetSite.Name & ".| Detalle: " & ex2.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 result = -1
+            Finally
+                If cnn IsNot Nothing Then cnn.Close()
             End Try
             Return result
         End Function
@@ -1329,8 +1362,9 @@ limpiar:
             Dim strSELECT As String = "SELECT * FROM BLOQUES WHERE CVE_DOC = " & CVE_DOC & " and estatus ='A'"
             Dim result As DataTable = Nothing
             Dim dtBloq As New DataTable
+            Dim cnn As SqlConnection = Nothing
             Try
-                Dim cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 cnn.Open()
 
                 Dim cmd As New SqlCommand
@@ -1343,6 +1377,8 @@ limpiar:
                 result = dtBloq
             Catch ex2 As Exception
                 MessageBox.Show("Error en " & ex2.TargetSite.Name & ".| Detalle: " & ex2.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If cnn IsNot Nothing Then cnn.Close()
             End Try
             Return result
         End Function
@@ -1355,12 +1391,13 @@ limpiar:
         ''' <returns>Book code or 0 if something wrong.</returns>
         Public Shared Function getCveBloqfromTableName(ByVal TableName As String) As Integer
             Dim dtTmp = New DataTable
+            Dim _cnn As SqlConnection = Nothing
             Try
                 Dim strTmp As String = "SELECT CVE_BLOQ FROM SYS.Tables tb " _
                                         & "INNER JOIN BLOQUES bl ON tb.name = 'IMPORT_L1_'+ convert(char, bl.cve_bloq) " _
                                         & "WHERE TB.NAME = @TableName Order by bl.cve_bloq desc"
 
-                Dim _cnn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                _cnn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 _cnn.Open()
                 Dim cmd As New SqlCommand
                 cmd.Connection = _cnn
@@ -1378,6 +1415,8 @@ limpiar:
 
             Catch ex As Exception
                 MessageBox.Show("Error en " & ex.TargetSite.Name & ".| Detalle: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If _cnn IsNot Nothing Then _cnn.Close()
             End Try
             Return Nothing
         End Function

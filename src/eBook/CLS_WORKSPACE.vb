@@ -274,7 +274,7 @@ Namespace eBook
 
         Private Function GetDetailName(sa As String, suc As String, esq As Integer) As String
 
-            GetDetailName = String.Empty
+            GetDetailName = Nothing
 
             Dim tablainfo As DataTable = Nothing
 

@@ -171,6 +171,8 @@ Namespace eBook
             Catch ex As Exception
                 System.Windows.Forms.MessageBox.Show("Error en función:" & ex.TargetSite.Name & vbCrLf & ex.Message, LORVAVEX.PROCNASA.GLOBAL.CONFIG.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                 Return False
+            Finally
+                If oConexion IsNot Nothing Then oConexion.Close()
             End Try
         End Function
         Sub inicializaConfig()
