@@ -89,7 +89,12 @@ Public Class ConfigImportTests
         Dim cnf As New CLS_FILE_VIRTUAL_CNF With {.bookCode = 5, .templateCode = 704, .WorkSheetName = "Sheet1", .BookName = "Sales's", .lastFileImported = "sales.xlsx",
             .IncludeColumn = {"S", "N", "S"}, .ColumnName = {"Account", "Notes", "Amount"}, .ColumnType = {"int", "text", "money"}, .KeyColumn = {"S", "N", "N"}, .OriginalName = {"Cuenta", "Nota", "Importe"}}
         Dim byBook As CLS_FILE_VIRTUAL_CNF = Nothing, byTemplate As CLS_FILE_VIRTUAL_CNF = Nothing, replaced As CLS_FILE_VIRTUAL_CNF = Nothing, grid As DataTable = Nothing
+        ' A book never imported: no file in its row.
+        db.Query("insert into BookConfiguration (bookCode, Templatecode, bookName, incCol, colNAme, type) values (3, 709, 'Fresh', 'S', 'Id', 'int'); select 1")
+        Dim fresh As CLS_FILE_VIRTUAL_CNF = Nothing, freshByBook As CLS_FILE_VIRTUAL_CNF = Nothing
         Dim msgs = Dialogs.Answering(Sub()
+                                         fresh = New CLS_FILE_VIRTUAL_CNF(709)
+                                         freshByBook = New CLS_FILE_VIRTUAL_CNF(3, 709, "Fresh")
                                          cnf.saveConf()
                                          byBook = New CLS_FILE_VIRTUAL_CNF(5, 704, "Sales's")
                                          byBook.ColumnName(1) = "Note"
@@ -109,6 +114,9 @@ Public Class ConfigImportTests
                           String.Join(",", loaded.KeyColumn), String.Join(",", loaded.OriginalName)})
             Assert.True(loaded.lastImportDate > Now.AddMinutes(-5))
         Next
+        For Each loaded In {fresh, freshByBook}
+            Assert.Equal({"3", "Id", "0", ""}, {loaded.bookCode.ToString, String.Join(",", loaded.ColumnName), String.Join(",", loaded.ColumnCode), loaded.lastFileImported})
+        Next
         Assert.Equal({"Account|S|", "Total|S|"}, Rows(CLS_FILE_VIRTUAL_CNF.getConfigInfo(704), "colNAme", "incCol", "origCol"))
         ' One bookCode for all the rows of a replace: loading by template gives them all back.
         Assert.Equal("Account,Total", String.Join(",", replaced.ColumnName))
@@ -124,14 +132,17 @@ Public Class ConfigImportTests
                  "insert into m_bk_tp_columns (templateCode, topicCode, code, description, idx) values (705, 9, 'A', 'Account', 1); " &
                  "insert into bookImportintestation (templateCode, templateHeader, headergidx) values (705, 3, 0); " &
                  "insert into BookImportConfig (bookCode, templateCode, SheetName, bookname, lastfileimported, IncludeColumn, ColumnName, ColumnType, templateHeader, headergidx) values (8, 705, 'Hoja', 'Imported', 'in.xlsx', '', 'Id', 'int', 3, 2); " &
-                 "insert into BookImportConfig (bookCode, templateCode, SheetName, bookname, lastfileimported, IncludeColumn, ColumnName, ColumnType, templateHeader, headergidx) values (8, 705, 'Hoja', 'Imported', 'in.xlsx', 'X', 'Name', 'text', 3, 1); select 1")
+                 "insert into BookImportConfig (bookCode, templateCode, SheetName, bookname, lastfileimported, IncludeColumn, ColumnName, ColumnType, templateHeader, headergidx) values (8, 705, 'Hoja', 'Imported', 'in.xlsx', 'X', 'Name', 'text', 3, 1); " &
+                 "insert into BookImportConfig (bookCode, templateCode, SheetName, bookname, IncludeColumn, ColumnName, ColumnType) values (9, 705, 'Hoja', 'Fresh', 'X', 'Id', 'int'); select 1")
         Dim cnf As New CLS_EXCEL_IMPORT_CNF With {.bookCode = 7, .templateCode = 705, .WorkSheetName = "Sheet1", .BookName = "Q1's", .lastFileImported = "q1.xlsx",
             .IncludeColumn = {"X", "", "X"}, .ColumnName = {"Account", "Note", "Amount"}, .ColumnType = {"int", "text", "money"}}
         Dim cols As New DataTable
         For Each c In {"description", "code", "type", "idx", "ColumnType"} : cols.Columns.Add(c) : Next
         cols.Rows.Add("Account", "A", "int", "1", "N")
         Dim byBook As CLS_EXCEL_IMPORT_CNF = Nothing, byTemplate As CLS_EXCEL_IMPORT_CNF = Nothing, all As CLS_EXCEL_IMPORT_LIST = Nothing, layout As DataTable = Nothing, replaced As DataTable = Nothing
+        Dim fresh As CLS_EXCEL_IMPORT_CNF = Nothing
         Dim msgs = Dialogs.Answering(Sub()
+                                         fresh = New CLS_EXCEL_IMPORT_CNF(9, 705, "Fresh")
                                          cnf.saveConf()
                                          cnf.saveConf()
                                          byBook = New CLS_EXCEL_IMPORT_CNF(7, 705, "Q1's")
@@ -146,9 +157,11 @@ Public Class ConfigImportTests
                      {byBook.bookCode.ToString, byBook.WorkSheetName, byBook.BookName, byBook.lastFileImported, String.Join(",", byBook.IncludeColumn),
                       String.Join(",", byBook.ColumnName), String.Join(",", byBook.ColumnType), String.Join(",", byBook.ColumnCode)})
         Assert.True(byBook.lastImportDate > Now.AddMinutes(-5))
+        ' A setting never imported (no file) loads whole.
+        Assert.Equal({"9", "Id", "0", ""}, {fresh.bookCode.ToString, String.Join(",", fresh.ColumnName), String.Join(",", fresh.ColumnCode), fresh.lastFileImported})
         Assert.Equal({"8", "705", "Imported", "Name,Id", "0"},
                      {byTemplate.bookCode.ToString, byTemplate.templateCode.ToString, byTemplate.BookName, String.Join(",", byTemplate.ColumnName), String.Join(",", byTemplate.ColumnCode)})
-        Assert.Equal({"7|Q1's|3", "8|Imported|2"}, all.list.Select(Function(c) c.bookCode & "|" & c.BookName & "|" & c.ColumnName.Length).OrderBy(Function(s) s).ToArray())
+        Assert.Equal({"7|Q1's|3", "8|Imported|2", "9|Fresh|1"}, all.list.Select(Function(c) c.bookCode & "|" & c.BookName & "|" & c.ColumnName.Length).OrderBy(Function(s) s).ToArray())
         Assert.Equal({"9|Sales|A|Account|1", "9|Sales|B|Amount|2"}, Rows(layout, "topicCode", "topicDescription", "column_code", "column_description", "idx"))
         Assert.Equal({"A|Account|int|1|N"}, Rows(db.Query("select * from m_bk_tp_columns where templateCode = 705"), "code", "description", "type", "idx", "ColumnType"))
         Assert.Equal({"9|Sales|A|Account|1"}, Rows(replaced, "topicCode", "topicDescription", "column_code", "column_description", "idx"))

@@ -66,10 +66,10 @@ Namespace eBook
                     m_bookName = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.BOOK_NAME).ToString().Trim
                     m_bookCode = bookCode
                     m_templateCode = templatecode
-                    ' A null in this column fails the conversion to Date and lands in the Catch,
-                    ' after the sheet and book name have already been set.
-                    m_lastImportedDate = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_IMPORTED_DATE)
-                    m_lastFileImported = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_FILE_IMPORTED)
+                    ' A book never imported may hold no date or file: the date keeps its default
+                    ' and the file reads as an empty string.
+                    If Not IsDBNull(myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_IMPORTED_DATE)) Then m_lastImportedDate = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_IMPORTED_DATE)
+                    m_lastFileImported = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_FILE_IMPORTED).ToString
 
                     ' The arrays are sized to the row count, so array index i - 1 maps to row i -
                     ' 1.
@@ -158,8 +158,8 @@ Namespace eBook
                     m_bookName = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.BOOK_NAME).ToString().Trim
                     m_bookCode = codeMax
                     m_templateCode = templatecode
-                    m_lastImportedDate = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_IMPORTED_DATE)
-                    m_lastFileImported = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_FILE_IMPORTED)
+                    If Not IsDBNull(myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_IMPORTED_DATE)) Then m_lastImportedDate = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_IMPORTED_DATE)
+                    m_lastFileImported = myDataSet.Tables(CONSTANTS.TABLE_NAME.CONFIG).Rows(0).Item(CONSTANTS.COLUMN_NAME.LAST_FILE_IMPORTED).ToString
 
                     ReDim IncludeColumn(cantidad - 1)
                     ReDim ColumnName(cantidad - 1)

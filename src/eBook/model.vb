@@ -48,10 +48,10 @@ Public Class CLS_EXCEL_IMPORT_CNF
                 Me.BookName = myDataset.Tables("Dataset").Rows(0).Item("bookname").ToString.Trim
                 Me.bookCode = bookCode
                 Me.templateCode = templatecode
-                ' A DBNull here cannot convert to Date and throws. The Catch then shows the
-                ' message and the arrays keep their one-element defaults.
-                lastImportDate = myDataset.Tables("Dataset").Rows(0).Item("lastimportdate")
-                lastFileImported = myDataset.Tables("Dataset").Rows(0).Item("lastfileimported")
+                ' A setting never imported may hold no date or file: the date keeps its default
+                ' and the file reads as an empty string.
+                If Not IsDBNull(myDataset.Tables("Dataset").Rows(0).Item("lastimportdate")) Then lastImportDate = myDataset.Tables("Dataset").Rows(0).Item("lastimportdate")
+                lastFileImported = myDataset.Tables("Dataset").Rows(0).Item("lastfileimported").ToString
                 ' This query has no ORDER BY, so array positions follow the row order the database
                 ' returns.
                 ReDim IncludeColumn(0 To nrows - 1)
@@ -128,8 +128,8 @@ Public Class CLS_EXCEL_IMPORT_CNF
                 BookName = myDataset.Tables("Dataset").Rows(0).Item("bookname").ToString.Trim
                 bookCode = myDataset.Tables("Dataset").Rows(0).Item("bookcode")
                 Me.templateCode = templatecode
-                lastImportDate = myDataset.Tables("Dataset").Rows(0).Item("lastimportdate")
-                lastFileImported = myDataset.Tables("Dataset").Rows(0).Item("lastfileimported")
+                If Not IsDBNull(myDataset.Tables("Dataset").Rows(0).Item("lastimportdate")) Then lastImportDate = myDataset.Tables("Dataset").Rows(0).Item("lastimportdate")
+                lastFileImported = myDataset.Tables("Dataset").Rows(0).Item("lastfileimported").ToString
                 ReDim IncludeColumn(0 To nrows - 1)
                 ReDim ColumnName(0 To nrows - 1)
                 ReDim ColumnType(0 To nrows - 1)
