@@ -244,7 +244,7 @@ Public Class CLS_CONFIGIMPORTEXCEL
                     If TABLA_ENC.Trim <> String.Empty Then
                         'busca los campos a almacenar en report Variables
                         tab_configenc = getConfigTable2(templateId)
-                        For i = 0 To tab_configenc.Rows.Count - 1
+                        For i = 0 To Math.Min(tab_configenc.Rows.Count, arrayCampos.Length) - 1
                             'llena el array de los campos a db de describe local table
                             arrayCampos(i) = "prompt" & tab_configenc.Rows(i)("HelpId")
                         Next

@@ -117,9 +117,9 @@ Public Class frmCopiarTablero
               + vbCrLf +
                     "Se Desea hacerlo manualmente?", "Validación de Información de Entrada", MessageBoxButtons.YesNo, MessageBoxIcon.Question) '<CodLoc+005+CodLoc>
 
-                ' Only a No answer returns to editing. Any other result falls through and accepts
-                ' the config file name that failed the structure check.
-                Case Windows.Forms.DialogResult.No '<CodLoc>
+                ' A Yes answer (fix it manually) returns to editing. Any other result falls through and
+                ' accepts the config file name that failed the structure check.
+                Case Windows.Forms.DialogResult.Yes '<CodLoc>
                     Me.TxtNombreConfiguracionTablero.Focus()
                     Exit Sub
 
