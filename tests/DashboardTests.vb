@@ -162,5 +162,12 @@ Public Class DashboardTests
         Assert.Equal(3.0, acc.Rows(0)("V"))
         Run(t, "saveNeedResultInStack", value(5), "B7") : Run(t, "saveNeedResultInStack", value(9), "B7")
         Assert.Equal(9.0, CType(Run(t, "getFilaSup", "B7", ""), DataTable).Rows(0)("V"))
+        ' A row's ratio to its base: a base under one, or past Integer range, still divides.
+        Dim dash As New DataTable : dash.Columns.Add("V", GetType(Double)) : dash.Columns.Add("V396788452", GetType(Double))
+        Dim row = dash.NewRow()
+        Run(t, "fillInfodashBoard", row, value(5), value(0.4))
+        Assert.Equal({5.0, 12.5}, {row("V"), row("V396788452")})
+        Run(t, "fillInfodashBoard", row, value(3000000000.0), value(6000000000.0))
+        Assert.Equal({3000000000.0, 0.5}, {row("V"), row("V396788452")})
     End Sub
 End Class

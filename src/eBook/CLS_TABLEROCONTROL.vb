@@ -967,7 +967,7 @@ Public Class CLS_TABLEROCONTROL
                 For Each Colm As DataColumn In sourceTable.Columns
                     Try
                         Row(Colm.ColumnName.Trim) = IIf(Not IsDBNull(sourceTable.Rows(0)(Colm.ColumnName.Trim)) AndAlso Not Double.IsNaN(sourceTable.Rows(0)(Colm.ColumnName.Trim)), sourceTable.Rows(0)(Colm.ColumnName.Trim), 0)
-                        If Not IsDBNull(sourceTable.Rows(0)(Colm.ColumnName.Trim)) AndAlso IsNumeric(sourceTable.Rows(0)(Colm.ColumnName.Trim)) AndAlso Not TableInfo Is Nothing AndAlso TableInfo.Rows.Count > 0 AndAlso Not IsDBNull(TableInfo.Rows(0)(Colm.ColumnName.Trim)) AndAlso IsNumeric(TableInfo.Rows(0)(Colm.ColumnName.Trim)) AndAlso CInt(TableInfo.Rows(0)(Colm.ColumnName.Trim)) <> 0 Then
+                        If Not IsDBNull(sourceTable.Rows(0)(Colm.ColumnName.Trim)) AndAlso IsNumeric(sourceTable.Rows(0)(Colm.ColumnName.Trim)) AndAlso Not TableInfo Is Nothing AndAlso TableInfo.Rows.Count > 0 AndAlso Not IsDBNull(TableInfo.Rows(0)(Colm.ColumnName.Trim)) AndAlso IsNumeric(TableInfo.Rows(0)(Colm.ColumnName.Trim)) AndAlso CDbl(TableInfo.Rows(0)(Colm.ColumnName.Trim)) <> 0 Then
                             Row(Colm.ColumnName.Trim & n.a(396788452)) = sourceTable.Rows(0)(Colm.ColumnName.Trim) / TableInfo.Rows(0)(Colm.ColumnName.Trim)
                         Else
                             Row(Colm.ColumnName.Trim & n.a(396788452)) = 0
