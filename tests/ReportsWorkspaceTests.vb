@@ -51,9 +51,16 @@ Public Class ReportsWorkspaceTests
         Assert.Equal({"VENTAS_ZONA", rep.SentenciaSql, "LIBR 3", "A"}, {loaded.Nombre, loaded.SentenciaSql, loaded.Cadena, loaded.Estatus})
         Assert.Equal(9101, loaded.Tablero)
         Assert.False(loaded.Basico)
-        Assert.Equal(1, CLS_Reportes.getReportConf(id).Rows.Count)
-        Assert.Contains(id, CLS_Reportes.getAllReports().Rows.Cast(Of DataRow).Select(Function(r) CInt(r("id"))))
-        Assert.Equal("@ZONA", loaded.dtVariables().Rows.Cast(Of DataRow).Single()("VARIABLE"))
+        ' Each call gives its connection back: on one pooled connection the next call still gets it.
+        Dim conf As DataTable = Nothing, all As DataTable = Nothing, vars As DataTable = Nothing
+        Assert.Empty(db.OnOnePooledConnection(Sub()
+                                                  conf = CLS_Reportes.getReportConf(id)
+                                                  all = CLS_Reportes.getAllReports()
+                                                  vars = loaded.dtVariables()
+                                              End Sub))
+        Assert.Equal(1, conf.Rows.Count)
+        Assert.Contains(id, all.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("id"))))
+        Assert.Equal("@ZONA", vars.Rows.Cast(Of DataRow).Single()("VARIABLE"))
 
         Dim sp = ""
         For i = 1 To 2   ' created, then dropped and created again

@@ -238,9 +238,10 @@ Namespace eBook
         Public Shared Function getReportConf(ByVal IdReporte As Integer) As DataTable
             Dim dtReporte As New DataTable
             Dim dtResultado As DataTable = Nothing
+            Dim conn As SqlConnection = Nothing
             Try
                 Dim strSQL As String = My.Resources.SP_REPORTE_CONS & IdReporte
-                Dim conn As SqlConnection = New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                conn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 conn.Open()
                 Dim com As New SqlCommand
                 com.Connection = conn
@@ -251,6 +252,8 @@ Namespace eBook
                 dtResultado = dtReporte
             Catch ex As Exception
                 MessageBox.Show(My.Resources.ERR_METHOD + ex.TargetSite.Name + My.Resources.CAUSA + ex.Message, My.Resources.EXCEPTION, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If conn IsNot Nothing Then conn.Close()
             End Try
             Return dtResultado
         End Function
@@ -258,9 +261,10 @@ Namespace eBook
         Public Shared Function getAllReports() As DataTable
             Dim dtReporte As New DataTable
             Dim dtResultado As DataTable = Nothing
+            Dim conn As SqlConnection = Nothing
             Try
                 Dim strSQL As String = My.Resources.SP_REPORTE_CONS
-                Dim conn As SqlConnection = New SqlConnection(CONFIG.CONN_STRING_BOOK)
+                conn = New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 conn.Open()
                 Dim com As New SqlCommand
                 com.Connection = conn
@@ -271,6 +275,8 @@ Namespace eBook
                 dtResultado = dtReporte
             Catch ex As Exception
                 MessageBox.Show(My.Resources.ERR_METHOD + ex.TargetSite.Name + My.Resources.CAUSA + ex.Message, My.Resources.EXCEPTION, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Finally
+                If conn IsNot Nothing Then conn.Close()
             End Try
             Return dtResultado
         End Function
