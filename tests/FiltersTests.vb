@@ -32,13 +32,15 @@ Public Class FiltersTests
     <Fact>
     Public Sub SaveUpdateLoadListAndDeleteAFilter()
         Dim panel As New Panel
-        Dim f As New CLS_TEMPLATEFILTERS With {.TEMPLATEID = 41, .FILTERSELECTION = "NOMBRE = @NOMBRE_0", .FILTERDESCRIPTION = "Clientes",
+        Dim f As New CLS_TEMPLATEFILTERS With {.TEMPLATEID = 40, .FILTERSELECTION = "NOMBRE = @NOMBRE_0", .FILTERDESCRIPTION = "Clientes viejos", .MODIFIEDQUERY = True,
             .FILTERCOLLECTION = {Row(panel, "NOMBRE", "System.String", "=", "Ana", True), Row(panel, "ALTA", "System.DateTime", ">=", #2/1/2024#, False, "OR")}}
         Dim first = 0, second = 0
         Dim loaded As CLS_TEMPLATEFILTERS = Nothing
         Assert.Empty(Dialogs.Answering(Sub()
                                            first = f.save()
                                            f.FILTERSELECTION = "NOMBRE LIKE @NOMBRE_0"
+                                           f.TEMPLATEID = 41
+                                           f.FILTERDESCRIPTION = "Clientes"
                                            f.FILTERCOLLECTION(0).txtFiltro.Text = "An%"
                                            second = f.save()
                                            loaded = New CLS_TEMPLATEFILTERS(first)
@@ -49,11 +51,14 @@ Public Class FiltersTests
         Assert.Equal({"NOMBRE|AND|=|An%|1|@NOMBRE_0", "ALTA|OR|>=|" & #2/1/2024#.ToShortDateString & "|0|@ALTA_1"},
                      db.Query("SELECT * FROM TemplateFilters_Det WHERE rtf_id = " & first & " ORDER BY rtfd_id").Rows.Cast(Of DataRow).
                         Select(Function(r) String.Join("|", r("rtfd_field"), r("rtfd_concat"), r("rtfd_operator"), r("rtfd_value"), r("rtfd_ask"), r("rtfd_name"))).ToArray())
-        Assert.Equal({41.ToString, "NOMBRE LIKE @NOMBRE_0", "Clientes"}, {loaded.TEMPLATEID.ToString, loaded.FILTERSELECTION, loaded.FILTERDESCRIPTION})
+        Assert.Equal({41.ToString, "NOMBRE LIKE @NOMBRE_0", "Clientes", "True"}, {loaded.TEMPLATEID.ToString, loaded.FILTERSELECTION, loaded.FILTERDESCRIPTION, loaded.MODIFIEDQUERY.ToString})
         Assert.Equal({"NOMBRE|nombre|AND|=|An%|True", "ALTA|alta|OR|>=|" & #2/1/2024#.ToShortDateString & "|False"},
                      loaded.FILTERCOLLECTION.Select(Function(c) String.Join("|", c.nomCampo, c.descCampos, c.cboConcatena.Text, c.cboOperador.SelectedValue,
                         If(c.dtpFiltro.Visible, c.dtpFiltro.Value.ToShortDateString, c.txtFiltro.Text), c.chkPreguntar.Checked)).ToArray())
         Assert.Equal({first}, CLS_TEMPLATEFILTERS.getAllFilters(41).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("rtf_id"))).ToArray())
+        ' The loaded filter saved as it is keeps its modified-query flag.
+        Assert.Empty(Dialogs.Answering(Sub() loaded.save()))
+        Assert.True(CBool(db.Query("SELECT rtf_modified_query FROM TemplateFilters_Enc WHERE rtf_id = " & first).Rows(0)(0)))
 
         Assert.Empty(Dialogs.Answering(Sub() CLS_TEMPLATEFILTERS.deletelogic(first)))
         Assert.Equal(0, CLS_TEMPLATEFILTERS.getAllFilters(41).Rows.Count)

@@ -222,8 +222,9 @@ Public Class CLS_TEMPLATEFILTERS
                             If encTableName.Trim <> String.Empty AndAlso detTableName.Trim <> String.Empty Then
 
                                 q = "update " & encTableName & " set rtf_user = '" &
-                                     Funciones.sqlEscape(userLogin) & "', rtf_dateupd = getdate(), rtf_filter = '" &
-                                     Funciones.sqlEscape(Mid(_FILTERSELECTION, 1, 4000)) & "', rtf_modified_query = " &
+                                     Funciones.sqlEscape(userLogin) & "', rtf_dateupd = getdate(), tpl_id = " & _TEMPLATEID & ", rtf_filter = '" &
+                                     Funciones.sqlEscape(Mid(_FILTERSELECTION, 1, 4000)) & "', rtf_querydesc = '" &
+                                     Funciones.sqlEscape(Mid(_FILTERDESCRIPTION, 1, 1000)) & "', rtf_modified_query = " &
                                      IIf(_MODIFIEDQUERY = True, "1", "0") & " where rtf_id = " & _FILTERID & "" & "; " & " select " & _FILTERID & "; "
 
                                 q += "delete from " & detTableName & " where rtf_id = " & _FILTERID & ";"
@@ -288,6 +289,9 @@ Public Class CLS_TEMPLATEFILTERS
 
                 _FILTERSELECTION = dtEnc.Rows(0).Item("rtf_filter").ToString.Trim
                 _FILTERDESCRIPTION = dtEnc.Rows(0).Item("rtf_querydesc").ToString.Trim
+                If Not IsDBNull(dtEnc.Rows(0).Item("rtf_modified_query")) Then
+                    _MODIFIEDQUERY = dtEnc.Rows(0).Item("rtf_modified_query")
+                End If
                 _FILTERCOLLECTION = getFilterCollection(_FILTERID)
             Else
                 MessageBox.Show("No ha sido posible cargar la información del filtro.")
