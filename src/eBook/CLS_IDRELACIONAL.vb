@@ -6,7 +6,7 @@ Namespace eBook
 ''' </summary>
 Public Class CLS_IDRELACIONAL
 
-    Public Shared Sub GUARDAR_(ByVal CVE_BLOQ As Integer, ByVal NUM_DOC As Integer)
+    Public Shared Function GUARDAR_(ByVal CVE_BLOQ As Integer, ByVal NUM_DOC As Integer) As Boolean
 
         Dim conn As SqlConnection = Nothing
         Dim comm As SqlCommand = Nothing
@@ -23,10 +23,10 @@ Public Class CLS_IDRELACIONAL
             comm.Parameters.AddWithValue("@CVE_BLOQ", CVE_BLOQ)
             comm.Parameters.AddWithValue("@NUM_DOC", NUM_DOC)
             comm.ExecuteNonQuery()
+            Return True
 
         Catch ex As Exception
-            ' The error is shown but not rethrown, so the caller carries on as if the insert had
-            ' succeeded.
+            ' The error is shown and False is returned, so the caller can tell the insert failed.
             MessageBox.Show("1- GUARDAR_ EN TABLA PCIDRELACIONAL: " & ex.Message)
         Finally
             ' Runs even when the constructor or Open failed, hence the Nothing checks.
@@ -35,8 +35,8 @@ Public Class CLS_IDRELACIONAL
             If conn IsNot Nothing Then conn.Dispose()
         End Try
 
-    End Sub
-    Public Shared Sub ACTUALIZAR_(ByVal CVE_BLOQ As Integer, ByVal NUM_DOC As Integer, ByVal CVE_ENC As Integer)
+    End Function
+    Public Shared Function ACTUALIZAR_(ByVal CVE_BLOQ As Integer, ByVal NUM_DOC As Integer, ByVal CVE_ENC As Integer) As Boolean
 
         Dim conn As SqlConnection = Nothing
         Dim comm As SqlCommand = Nothing
@@ -55,6 +55,7 @@ Public Class CLS_IDRELACIONAL
             comm.Parameters.AddWithValue("@NUM_DOC", NUM_DOC)
             comm.Parameters.AddWithValue("@CVE_ENC", CVE_ENC)
             comm.ExecuteNonQuery()
+            Return True
 
         Catch ex As Exception
             MessageBox.Show("2- CARGAR_DATOS_REQUISICIONES_BLOQUEADAS: " & ex.Message)
@@ -64,6 +65,6 @@ Public Class CLS_IDRELACIONAL
             If conn IsNot Nothing Then conn.Dispose()
         End Try
 
-    End Sub
+    End Function
 End Class
 End Namespace

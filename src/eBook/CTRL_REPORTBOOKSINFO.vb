@@ -193,6 +193,7 @@ Public Class CTRL_REPORTBOOKSINFO
 
         Try
             TextBox2.Text = String.Empty
+            Label5.Text = String.Empty
 
             If _ModBooks IsNot Nothing Then
                 ' The table is copied again, so _Books never shares rows with _ModBooks. Without a
