@@ -72,7 +72,7 @@ Public Class TemplatesTests
                       ctrls(2).TipoCampo & ":" & ctrls(2).Nombre & ":" & ctrls(2).Letra & ":" & ctrls(2).Formula})
         Assert.Equal(ids, ctrls.Select(Function(c) c.ID_Datos))
         Dim fixedNames = CLS_PLANTILLA.getEncFixedFields().Select(Function(c) c.Nombre).ToArray()
-        Assert.Equal({"DESC_DOC", "ESTATUS_DOC", "TIPO_DOC", "PARENTTID", "ESTA_BLOQ", "CVE_BLOQ", "VERSION", "FCH_INIDES", "FCH_FINDES"}, fixedNames)
+        Assert.Equal({"DESC_DOC", "ESTATUS_DOC", "TIPO_DOC", "PARENTTID", "ESTA_BLOQ", "ALTO_PNLENC", "VERSION", "FCH_INIDES", "FCH_FINDES"}, fixedNames)
         Assert.Equal(fixedNames.Concat({"IMPORTE", "FOTO", "TOTAL"}), CLS_PLANTILLA.getControlCollection(id, True).Select(Function(c) c.Nombre))
 
         Dim view = NewTemplate("Campos vista", id)
@@ -93,6 +93,29 @@ Public Class TemplatesTests
         Assert.Equal(0, foundTab)
         Assert.True(CLS_PLANTILLA.isInHelpTable("ROJO", tabId))
         Assert.False(CLS_PLANTILLA.isInHelpTable("AZUL", tabId))
+    End Sub
+
+    <Fact>
+    Public Sub TemplateReadsAndHelpCallsGiveTheirConnectionBack()
+        Dim id = NewTemplate("Conexiones")
+        db.Query("CREATE TABLE TEST_TALLAS (CODIGO VARCHAR(10)); INSERT INTO TEST_TALLAS (CODIGO) VALUES ('CH')")
+        Dim tabId = CInt(Scalar("INSERT INTO TAB_EST (Descrip, TabNom, Campo1) VALUES ('Tallas', 'TEST_TALLAS', 'CODIGO'); SELECT SCOPE_IDENTITY()"))
+        Dim found As New List(Of Object)
+        Dim msgs = db.OnOnePooledConnection(
+            Sub()
+                found.Add(CLS_PLANTILLA.getTemplateConf(id)?.Rows.Count)
+                found.Add(CLS_PLANTILLA.getTemplateFieldsInfo(id)?.Tables.Count)
+                found.Add(CLS_PLANTILLA.getTemplateFieldsInfo(id, "ENCABEZADO")?.Tables.Count)
+                found.Add(CLS_PLANTILLA.GetAllPlantillas()?.Select("template_desc = 'Conexiones'").Length)
+                found.Add(CLS_PLANTILLA.GetAllDescPlantillas()?.Select("template_desc = 'Conexiones'").Length)
+                found.Add(CLS_PLANTILLA.SaveHelpConf(id, "TALLA", tabId))
+                found.Add(CLS_PLANTILLA.getHelpConf(id, "TALLA", 0))
+                found.Add(CLS_PLANTILLA.isInHelpTable("CH", tabId))
+                found.Add(CLS_PLANTILLA.getAllVistasfromTemplate(id)?.Rows.Count)
+                found.Add(CLS_PLANTILLA.chkIfTemplateExists("CONEXIONES"))
+            End Sub)
+        Assert.Empty(msgs)
+        Assert.Equal({1, 3, 3, 1, 1, True, "Tallas", True, 0, True}, found)
     End Sub
 
     <Fact>
@@ -117,6 +140,7 @@ Public Class TemplatesTests
 
     <Fact>
     Public Sub FieldSettingsAreInsertedAndUpdatedForEveryFieldType()
+        Assert.Equal("", New CLS_ControlBase().ActualizaChecka)
         For Each tipo In {"DATETIME", "INTEGER", "DECIMAL", "STRING", "DATAFIELD", "FORMULAE"}
             Dim c As New CLS_ControlBase With {.TipoCampo = tipo, .Nombre = "F_" & tipo, .Descripcion = tipo, .ID_Plantilla = 900, .Letra = "B", .Configuracion = 2}
             c.ID_Datos = c.Insert()
@@ -135,7 +159,7 @@ Public Class TemplatesTests
             g.Descripcion = tipo & " nuevo"
             g.Update_()
         Next
-        Assert.Equal({"TEXTO|0|TEXTO nuevo|", "CHOICE|CHOICE|CHOICE nuevo|", "LOOKUP|LOOKUP|LOOKUP nuevo|", "LINK|FILE|LINK|", "CHECK||CHECK nuevo|ws", "FN||FN nuevo|"},
+        Assert.Equal({"TEXTO|0|TEXTO nuevo|", "CHOICE|CHOICE|CHOICE nuevo|", "LOOKUP|LOOKUP|LOOKUP nuevo|", "LINK|FILE|LINK nuevo|", "CHECK||CHECK nuevo|ws", "FN||FN nuevo|"},
                      db.Query("select NOMBRE, TIPO, DESCRIPCION, WS from TPLANTILLACAMPOS where ID_PLANTILLA = 901 order by ID_DATOS").Rows.Cast(Of DataRow).
                         Select(Function(r) Mid(CStr(r(0)), 3) & "|" & String.Join("|", r.ItemArray.Skip(1))).ToArray())
     End Sub

@@ -228,7 +228,7 @@ Public Class CLS_ControlBase
     ''' <summary>
     ''' Campo que indica si el campo actualiza o no la bandera de la tabla de objetos.
     ''' </summary>
-    Private _actualizachecka As String
+    Private _actualizachecka As String = String.Empty
 
     ''' <summary>
     ''' Campo que indica si el campo actualiza o no la bandera de la tabla de objetos.

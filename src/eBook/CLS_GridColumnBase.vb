@@ -642,9 +642,8 @@ Namespace eBook
 
                 Select Case _TipoCampo.Trim.ToUpper
 
-                    ' LINK is not listed here, although Insert_ accepts it. A LINK field builds no
-                    ' statement, nothing is sent, and 0 is returned.
-                    Case "TEXTO", "CHOICE", "LOOKUP"
+                    ' LINK is saved as the other text types are, as Insert_ accepts it with them.
+                    Case "TEXTO", "CHOICE", "LOOKUP", "LINK"
 
                         ' The first statement updates only this row, keyed by ID_DATOS. Here ANCHO
                         ' is taken from Width for CHOICE too, unlike on insert.
@@ -815,10 +814,11 @@ Namespace eBook
 
                 End Select
 
-                ' The statements of the batch run together through one ExecuteScalar call. Its
-                ' result is returned as the method's value, or 0 when no statement was built.
+                ' The statements of the batch run together through one ExecuteNonQuery call. The
+                ' rows they changed are returned as the method's value, or 0 when no statement was
+                ' built.
                 If Not query.Trim() = String.Empty Then
-                    Dim result As Integer = CInt(SqlHelper.ExecuteScalar(query, CONFIG.CONN_STRING_BOOK))
+                    Dim result As Integer = SqlHelper.ExecuteNonQuery(query, CONFIG.CONN_STRING_BOOK)
                     reg = result
                 End If
 

@@ -222,6 +222,8 @@ Public Class CLS_PLANTILLA
             getTemplateConf = _dt
         Catch ee As Exception
             MessageBox.Show("Error en la función " & ee.TargetSite.Name & ". " & ee.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If _conn IsNot Nothing Then _conn.Close()
         End Try
     End Function
     Public Shared Function getTemplateFieldsInfo(CVE_DOC As Integer) As DataSet
@@ -255,6 +257,8 @@ Public Class CLS_PLANTILLA
             Return mDs
         Catch ee As Exception
             MessageBox.Show("Error en la función " & ee.TargetSite.Name & ". " & ee.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If _myConn IsNot Nothing Then _myConn.Close()
         End Try
     End Function
     Public Shared Function getTemplateFieldsInfo(CVE_DOC As Integer, tipo_sec As String) As DataSet
@@ -287,6 +291,8 @@ Public Class CLS_PLANTILLA
             Return mDs
         Catch ee As Exception
             MessageBox.Show("Error en la función " & ee.TargetSite.Name & ". " & ee.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If _myConn IsNot Nothing Then _myConn.Close()
         End Try
     End Function
     Public Shared Function GetAllPlantillas() As DataTable
@@ -310,6 +316,8 @@ Public Class CLS_PLANTILLA
             GetAllPlantillas = _dt
         Catch ee As Exception
             MessageBox.Show("Error en la función " & ee.TargetSite.Name & ". " & ee.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If _conn IsNot Nothing Then _conn.Close()
         End Try
     End Function
     Public Shared Function GetAllDescPlantillas() As DataTable
@@ -333,6 +341,8 @@ Public Class CLS_PLANTILLA
             GetAllDescPlantillas = _dt
         Catch ee As Exception
             MessageBox.Show("Error en la función " & ee.TargetSite.Name & ". " & ee.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If _conn IsNot Nothing Then _conn.Close()
         End Try
     End Function
     Public Shared Function getHelpConf(templateCode As Integer, fieldName As String, ByRef tabId As Integer) As String
@@ -365,6 +375,8 @@ Public Class CLS_PLANTILLA
         Catch ex As Exception
             MessageBox.Show("Error en la función " & ex.TargetSite.Name & ". " & ex.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
             getHelpConf = String.Empty
+        Finally
+            If mConn IsNot Nothing Then mConn.Close()
         End Try
     End Function
     Public Shared Function SaveHelpConf(templateCode As Integer, fieldName As String, tabId As Integer) As Boolean
@@ -388,6 +400,8 @@ Public Class CLS_PLANTILLA
         Catch ex As Exception
             MessageBox.Show("Error en la función " & ex.TargetSite.Name & ". " & ex.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
+        Finally
+            If mConn IsNot Nothing Then mConn.Close()
         End Try
     End Function
     Public Shared Function isInHelpTable(value As String, tabId As Integer) As Boolean
@@ -462,6 +476,8 @@ Public Class CLS_PLANTILLA
         Catch ex As Exception
             MessageBox.Show("Error en la función " & ex.TargetSite.Name & ". " & ex.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
+        Finally
+            If mConn IsNot Nothing Then mConn.Close()
         End Try
     End Function
     Public Shared Function getAllVistasfromTemplate(TemplateID As Integer) As DataTable
@@ -483,6 +499,8 @@ Public Class CLS_PLANTILLA
             getAllVistasfromTemplate = mDatatable
         Catch ex As Exception
             MessageBox.Show("Error en la función " & ex.TargetSite.Name & ". " & ex.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If mConn IsNot Nothing Then mConn.Close()
         End Try
     End Function
     Shared Function getEncFixedFields() As CLS_ControlBase()
@@ -523,7 +541,7 @@ Public Class CLS_PLANTILLA
                         mControl.TipoCampo = "CAMPOSCAPTURA"
                     Case 5
                         mControl.Descripcion = "Altura Panel de Encabezado"
-                        mControl.Nombre = "CVE_BLOQ"
+                        mControl.Nombre = "ALTO_PNLENC"
                         mControl.TipoCampo = "TEXTOS"
                     Case 6
                         mControl.Descripcion = "Versión (Solo Programadores)"
@@ -743,9 +761,8 @@ Public Class CLS_PLANTILLA
                 mConn.Open()
                 mResult = mCMD.ExecuteScalar()
             End Using
-            ' This is True only when the count is exactly 1. Two or more matching names also give
-            ' False.
-            If mResult = 1 Then
+            ' This is True when one or more templates carry the name.
+            If mResult >= 1 Then
                 Return True
             Else
                 Return False
