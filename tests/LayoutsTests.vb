@@ -27,6 +27,8 @@ Public Class LayoutsTests
         Assert.Equal("idpub|int||True|False|St98", Cols(ds.Tables("t_publication"))(1))
         Assert.Equal("VERSION|int|1|True|False|isnull(VERSION, 1)", Cols(ds.Tables("DEFAULT_TABLE"))(30))
         Assert.Equal(1, ds.Tables("PartsDataTable").Select("FieldName = 'EBOOK_ID'").Length)
+        Assert.Equal("varchar(100)", ds.Tables("Books").Select("FieldName = 'NameBook'")(0)("SQLTypeName"))
+        Assert.Equal("string255", ds.Tables("EBOOK_MULTIMEDIAS").Select("FieldName = 'Url'")(0)("SQLTypeName"))
     End Sub
 
     <Fact>

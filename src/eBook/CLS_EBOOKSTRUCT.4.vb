@@ -74,7 +74,7 @@ Namespace eBook
                     '//Description
                     r = .NewRow
                     r.FieldName = "NameBook"
-                    r.SQLTypeName = SQLFields.Int
+                    r.SQLTypeName = SQLFields.VarChar(100)
                     r.DefaultValue = String.Empty
                     r.AllowNull = True
                     r.IsIdentity = False

@@ -529,7 +529,7 @@ Partial Public Class CLS_EBOOKSTRUCT
 
             oDatabaseSchemaRow = CType(oDataTable.NewRow, DatabaseSchemaRow) : With oDatabaseSchemaRow
                 .FieldName = "Url"
-                .SQLTypeName = "datetime"
+                .SQLTypeName = "string255"
                 .DefaultValue = String.Empty
                 .AllowNull = True
                 .IsIdentity = False
