@@ -41,11 +41,16 @@ Public Class EntityObjectsTests
     End Sub
 
     <Fact>
-    Public Sub EmployeeStartDateRoundTripsAndThrowsWhileUnset()
+    Public Sub EmployeeStartDateRoundTripsAndIsNoDateWhileUnset()
         Dim e As New CLS_EmployeeInfo
-        Assert.Throws(Of InvalidCastException)(Function() e.FechaInicioRelLaboral)
+        Assert.Equal(Date.MinValue, e.FechaInicioRelLaboral)
         e.FechaInicioRelLaboral = #3/4/2020#
         Assert.Equal(#3/4/2020#, e.FechaInicioRelLaboral)
+    End Sub
+
+    <Fact>
+    Public Sub MenuButtonColumnsAreNamedAsItsProperties()
+        Assert.All(GetType(CLS_MenuVisualBotonInfo.FieldName).GetFields().Where(Function(f) f.Name <> "Id"), Sub(f) Assert.Equal(f.Name, f.GetValue(Nothing)))
     End Sub
 
     <Fact>

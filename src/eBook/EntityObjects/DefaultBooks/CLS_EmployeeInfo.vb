@@ -59,10 +59,10 @@ Public Class CLS_EmployeeInfo
     Private _FechaInicioRelLaboral As String = String.Empty
     Public Property FechaInicioRelLaboral() As Date
         Get
-            ' Reading this before any value is set throws, because the backing field starts as
-            ' String.Empty and CDate cannot convert an empty string. CDate parses with the current
-            ' culture, so text written under one culture can misread or fail under another, for
-            ' example 03/04 as day/month versus month/day.
+            ' Before any value is set the backing field is String.Empty, which reads as Date's
+            ' default. CDate parses with the current culture, so text written under one culture
+            ' can misread or fail under another, for example 03/04 as day/month versus month/day.
+            If _FechaInicioRelLaboral = String.Empty Then Return Nothing
             Return CDate(_FechaInicioRelLaboral)
         End Get
         Set(value As Date)

@@ -10,7 +10,7 @@ Public Class CLS_MenuVisualBotonInfo
         Public Const IdMenuVisual As String = "IdMenuVisual"
         Public Const Clave As String = "Clave"
         Public Const Nombre As String = "Nombre"
-        Public Const Descripcion As String = "Descricion"
+        Public Const Descripcion As String = "Descripcion"
         Public Const TipoBoton As String = "TipoBoton"
         Public Const ColorFoco As String = "ColorFoco"
         Public Const CoordenadaX As String = "CoordenadaX"
