@@ -1009,7 +1009,7 @@ Public Class CLS_ControlBase
 
 
             If cmdText.Trim <> String.Empty Then
-                sResp = CInt(LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteScalar(cmdText, LORVAVEX.PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK))
+                sResp = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(cmdText, LORVAVEX.PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
             End If
 
             Return sResp
