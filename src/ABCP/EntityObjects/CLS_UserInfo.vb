@@ -24,7 +24,7 @@ Namespace ABCP.EntityObjects
         ''' until narrower bounds are set.
         ''' </summary>
         Private _InitialDay As Int16 = 1
-        Private _FinialDay As Int16 = 31
+        Private _FinalDay As Int16 = 31
         ''' <summary>
         ''' Both hour bounds share the same fixed calendar date, so comparing them compares only the
         ''' time of day. The defaults span 00:00:00 to 23:59:59, which is the whole day.
@@ -121,10 +121,10 @@ Namespace ABCP.EntityObjects
 
         Public Property FinalDay() As Int16
             Get
-                Return _FinialDay
+                Return _FinalDay
             End Get
             Set(ByVal value As Int16)
-                _FinialDay = value
+                _FinalDay = value
             End Set
         End Property
 
