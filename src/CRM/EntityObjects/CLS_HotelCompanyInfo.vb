@@ -37,12 +37,12 @@ Namespace CRM.EntityObjects
 		Dim _ExtC1 As String = String.Empty
 		Dim _ExtC2 As String = String.Empty
 		Dim _ExtC3 As String = String.Empty
-		Dim _CveSFi As String = String.Empty
+		Dim _CvSeme As String = String.Empty
 		''' <summary>
 		''' This field has no initializer, so FolCed returns Nothing until a non-empty value is
 		''' assigned. Every other text property starts as an empty string.
 		''' </summary>
-		Dim _FolFis As String
+		Dim _FolCed As String
 		''' <summary>
 		''' A new record starts with OriEmp 1. The setter accepts any integer without checks.
 		''' </summary>
@@ -149,9 +149,7 @@ Namespace CRM.EntityObjects
 			End Get
 			Set(ByVal value As String)
 				If Not String.IsNullOrEmpty(value) Then
-					' VB names are case-insensitive, so _CodPos here is the same field as _Codpos
-					' declared above.
-					_CodPos = Mid(value.Trim.ToUpper, 1, 10)
+					_Codpos = Mid(value.Trim.ToUpper, 1, 10)
 				End If
 			End Set
 		End Property
@@ -358,25 +356,25 @@ Namespace CRM.EntityObjects
 			End Set
 		End Property
 		''' <summary>
-		''' CvSeme reads and writes _CveSFi and keeps at most 4 characters.
+		''' CvSeme keeps at most 4 characters.
 		''' </summary>
 		Public Property CvSeme As String
 			Get
-				Return _CveSFi
+				Return _CvSeme
 			End Get
 			Set(ByVal value As String)
 				If Not String.IsNullOrEmpty(value) Then
-					_CveSFi = Mid(value.Trim.ToUpper, 1, 4)
+					_CvSeme = Mid(value.Trim.ToUpper, 1, 4)
 				End If
 			End Set
 		End Property
 		Public Property FolCed As String
 			Get
-				Return _FolFis
+				Return _FolCed
 			End Get
 			Set(ByVal value As String)
 				If Not String.IsNullOrEmpty(value) Then
-					_FolFis = Mid(value.Trim.ToUpper, 1, 20)
+					_FolCed = Mid(value.Trim.ToUpper, 1, 20)
 				End If
 			End Set
 		End Property
