@@ -114,9 +114,9 @@ Namespace SqlServerStandIn
                       " ON " & table.Render() & " " & Lexer.Render(ts.GetRange(open, close - open + 1))
             Dim whereAt = ts.FindIndex(close, Function(t) t.Kw("WHERE"))
             If whereAt > 0 Then
-                Dim e2 = ts.FindIndex(whereAt, Function(t) t.KwAny("WITH", "ON"))
-                If e2 < 0 Then e2 = ts.Count
-                sql &= " WHERE " & Lexer.Render(Rewriter.Rewrite(ts.GetRange(whereAt + 1, e2 - whereAt - 1)))
+                Dim whereEnd = ts.FindIndex(whereAt, Function(t) t.KwAny("WITH", "ON"))
+                If whereEnd < 0 Then whereEnd = ts.Count
+                sql &= " WHERE " & Lexer.Render(Rewriter.Rewrite(ts.GetRange(whereAt + 1, whereEnd - whereAt - 1)))
             End If
             e.RunRaw(sql)
         End Sub

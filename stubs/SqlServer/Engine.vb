@@ -72,9 +72,9 @@ Namespace SqlServerStandIn
         Public Log As IO.TextWriter             ' when set, each SQLite statement is written here
         Public Cancelled As Func(Of Boolean)   ' true once the client has sent something (ATTENTION) or gone
 
-        Public Sub New(databaseFile As String, cat0 As CatalogData)
+        Public Sub New(databaseFile As String, catalogData As CatalogData)
             FunctionRegistry.RegisterAll()
-            Cat = cat0
+            Cat = catalogData
             Current = Me
             Cn = New SqliteConnection("Data Source=" & databaseFile & ";Version=3;")
             Cn.Open()
@@ -473,13 +473,13 @@ Namespace SqlServerStandIn
                 Dim q As New List(Of Tok) From {Tok.Word("CREATE"), Tok.Word("TABLE"), target, Tok.Word("AS")}
                 q.AddRange(ts.GetRange(0, listEnd))
                 q.AddRange(ts.GetRange(listEnd + 2, ts.Count - listEnd - 2))
-                Dim n0 As Long
-                Query(Rewriter.Rewrite(q), f, n0)
+                Dim copied As Long
+                Query(Rewriter.Rewrite(q), f, copied)
                 Catalog.Refresh(Cn)
                 Using c As New SqliteCommand("SELECT count(*) FROM " & target.Render(), Cn)
-                    n0 = CLng(c.ExecuteScalar())
+                    copied = CLng(c.ExecuteScalar())
                 End Using
-                DoneDml(n0, CmdInsert, f)
+                DoneDml(copied, CmdInsert, f)
                 Return
             End If
             Dim cnt As Long
@@ -592,9 +592,9 @@ Namespace SqlServerStandIn
                 Dim fromEnd = If(whereAt > 0, whereAt, ts.Count)
                 Dim fromToks = ts.GetRange(fromAt + 1, fromEnd - fromAt - 1)
                 Dim whereToks = If(whereAt > 0, ts.GetRange(whereAt + 1, ts.Count - whereAt - 1), New List(Of Tok))
-                Dim alias1 = target(target.Count - 1)
-                Dim table = TableForAlias(fromToks, alias1)
-                Dim cond As New List(Of Tok) From {alias1, Tok.Sym("."), Tok.Word("rowid"), Tok.Sym("="), Tok.Word("__u"), Tok.Sym("."), Tok.Word("rowid")}
+                Dim targetAlias = target(target.Count - 1)
+                Dim table = TableForAlias(fromToks, targetAlias)
+                Dim cond As New List(Of Tok) From {targetAlias, Tok.Sym("."), Tok.Word("rowid"), Tok.Sym("="), Tok.Word("__u"), Tok.Sym("."), Tok.Word("rowid")}
                 If whereToks.Count > 0 Then
                     cond.Add(Tok.Word("AND")) : cond.Add(Tok.Sym("(")) : cond.AddRange(whereToks) : cond.Add(Tok.Sym(")"))
                 End If
@@ -606,7 +606,7 @@ Namespace SqlServerStandIn
                     q.AddRange(a.GetRange(2, a.Count - 2)) : q.Add(Tok.Word("FROM")) : q.AddRange(fromToks)
                     q.Add(Tok.Word("WHERE")) : q.AddRange(cond) : q.Add(Tok.Word("LIMIT")) : q.Add(New Tok(TokKind.Num, "1")) : q.Add(Tok.Sym(")"))
                 Next
-                q.AddRange({Tok.Word("WHERE"), Tok.Word("__u"), Tok.Sym("."), Tok.Word("rowid"), Tok.Word("IN"), Tok.Sym("("), Tok.Word("SELECT"), alias1, Tok.Sym("."), Tok.Word("rowid"), Tok.Word("FROM")})
+                q.AddRange({Tok.Word("WHERE"), Tok.Word("__u"), Tok.Sym("."), Tok.Word("rowid"), Tok.Word("IN"), Tok.Sym("("), Tok.Word("SELECT"), targetAlias, Tok.Sym("."), Tok.Word("rowid"), Tok.Word("FROM")})
                 q.AddRange(fromToks)
                 If whereToks.Count > 0 Then q.Add(Tok.Word("WHERE")) : q.AddRange(whereToks)
                 q.Add(Tok.Sym(")"))
@@ -637,12 +637,12 @@ Namespace SqlServerStandIn
             Dim from2 = FindWord(ts, e, "FROM")
             If from2 > 0 Then
                 ' DELETE x FROM t x JOIN ... WHERE w -> DELETE FROM t WHERE rowid IN (SELECT x.rowid FROM t x JOIN ... WHERE w)
-                Dim alias1 = ts(e - 1)
+                Dim targetAlias = ts(e - 1)
                 Dim fromToks = ts.GetRange(from2 + 1, ts.Count - from2 - 1)
                 Dim whereAt = FindWord(fromToks, 0, "WHERE")
-                Dim table = TableForAlias(If(whereAt >= 0, fromToks.GetRange(0, whereAt), fromToks), alias1)
+                Dim table = TableForAlias(If(whereAt >= 0, fromToks.GetRange(0, whereAt), fromToks), targetAlias)
                 q = New List(Of Tok) From {Tok.Word("DELETE"), Tok.Word("FROM"), table, Tok.Word("WHERE"), Tok.Word("rowid"), Tok.Word("IN"),
-                                           Tok.Sym("("), Tok.Word("SELECT"), alias1, Tok.Sym("."), Tok.Word("rowid"), Tok.Word("FROM")}
+                                           Tok.Sym("("), Tok.Word("SELECT"), targetAlias, Tok.Sym("."), Tok.Word("rowid"), Tok.Word("FROM")}
                 q.AddRange(fromToks) : q.Add(Tok.Sym(")"))
             End If
             If FmtOnly Then Return
@@ -672,9 +672,9 @@ Namespace SqlServerStandIn
                 Dim op = ts(2).Text
                 Dim expr = ts.GetRange(3, ts.Count - 3)
                 If op.Length = 2 AndAlso op.EndsWith("=") Then
-                    Dim e2 As New List(Of Tok) From {ts(1), Tok.Sym(op.Substring(0, 1)), Tok.Sym("(")}
-                    e2.AddRange(expr) : e2.Add(Tok.Sym(")"))
-                    expr = e2
+                    Dim expanded As New List(Of Tok) From {ts(1), Tok.Sym(op.Substring(0, 1)), Tok.Sym("(")}
+                    expanded.AddRange(expr) : expanded.Add(Tok.Sym(")"))
+                    expr = expanded
                 ElseIf op <> "=" Then
                     Throw New TSqlException("Incorrect syntax near '" & op & "'.", 102)
                 End If

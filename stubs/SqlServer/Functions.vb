@@ -38,7 +38,7 @@ Namespace SqlServerStandIn
             End SyncLock
         End Function
 
-        Public Function NameOf1(id As Long) As String
+        Public Function NameOfId(id As Long) As String
             SyncLock sync
                 Dim n As String = Nothing
                 Return If(byId.TryGetValue(id, n), n, Nothing)
@@ -79,8 +79,8 @@ Namespace SqlServerStandIn
         Public Function TypeOfObject(name As String) As String
             Return Cur().TypeOfObject(name)
         End Function
-        Public Function NameOf1(id As Long) As String
-            Return Cur().NameOf1(id)
+        Public Function NameOfId(id As Long) As String
+            Return Cur().NameOfId(id)
         End Function
         Public Function DatabaseName() As String
             Return Cur().DatabaseName
@@ -284,10 +284,10 @@ Namespace SqlServerStandIn
             If IsNull(v) Then Return DBNull.Value
             Dim d As Date
             Dim st = If(IsNull(style), -1, CInt(Convert.ToDouble(style)))
-            Dim s1 = ToText(v).Trim()
+            Dim s = ToText(v).Trim()
             Dim ok = False
             If st Mod 100 = 3 OrElse st Mod 100 = 4 OrElse st Mod 100 = 5 Then
-                ok = Date.TryParseExact(s1, {"dd/MM/yyyy", "dd.MM.yyyy", "dd-MM-yyyy", "dd/MM/yy", "dd/MM/yyyy HH:mm:ss"}, TypeMap.Inv, DateTimeStyles.None, d)
+                ok = Date.TryParseExact(s, {"dd/MM/yyyy", "dd.MM.yyyy", "dd-MM-yyyy", "dd/MM/yy", "dd/MM/yyyy HH:mm:ss"}, TypeMap.Inv, DateTimeStyles.None, d)
             End If
             If Not ok Then ok = ToDate(v, d)
             If Not ok Then Throw New ArgumentException("Conversion failed when converting date and/or time from character string.")
@@ -312,7 +312,7 @@ Namespace SqlServerStandIn
 
         Public Function ObjectProperty(id As Object, prop As Object) As Object
             If IsNull(id) Then Return DBNull.Value
-            Dim n = Catalog.NameOf1(CLng(Convert.ToDouble(id)))
+            Dim n = Catalog.NameOfId(CLng(Convert.ToDouble(id)))
             If n Is Nothing Then Return DBNull.Value
             Dim t = Catalog.TypeOfObject(n)
             Select Case ToText(prop).ToLowerInvariant()
@@ -324,21 +324,21 @@ Namespace SqlServerStandIn
         End Function
 
         Public Function TypeBase(t As Object) As Object
-            Dim s1 = ToText(t).ToLowerInvariant().Trim()
-            Dim p = s1.IndexOf("("c)
-            Return If(p >= 0, s1.Substring(0, p).Trim(), If(s1 = "", "sql_variant", s1))
+            Dim typeText = ToText(t).ToLowerInvariant().Trim()
+            Dim p = typeText.IndexOf("("c)
+            Return If(p >= 0, typeText.Substring(0, p).Trim(), If(typeText = "", "sql_variant", typeText))
         End Function
 
         Public Function TypeArg(t As Object, k As Integer) As Object
-            Dim s1 = ToText(t)
-            Dim p = s1.IndexOf("("c)
+            Dim typeText = ToText(t)
+            Dim p = typeText.IndexOf("("c)
             If p < 0 Then
-                Dim f = TypeMap.Family(s1)
+                Dim f = TypeMap.Family(typeText)
                 If k = 0 AndAlso (ToText(TypeBase(t)).EndsWith("text") OrElse ToText(TypeBase(t)).EndsWith("varchar")) Then Return -1L
                 If k = 0 AndAlso f = "int" Then Return DBNull.Value
                 Return DBNull.Value
             End If
-            Dim args = s1.Substring(p + 1).TrimEnd(")"c, " "c).Split(","c)
+            Dim args = typeText.Substring(p + 1).TrimEnd(")"c, " "c).Split(","c)
             Dim n As Long
             If k < args.Length AndAlso Long.TryParse(args(k).Trim(), n) Then Return n
             If k < args.Length AndAlso args(k).Trim().ToLowerInvariant() = "max" Then Return -1L
@@ -442,7 +442,7 @@ Namespace SqlServerStandIn
                     Return Catalog.IdOf(Fn.ToText(a(0)))
                 Case "object_name"
                     If Fn.IsNull(a(0)) Then Return DBNull.Value
-                    Return If(CObj(Catalog.NameOf1(CLng(Convert.ToDouble(a(0))))), DBNull.Value)
+                    Return If(CObj(Catalog.NameOfId(CLng(Convert.ToDouble(a(0))))), DBNull.Value)
                 Case "objectproperty"
                     Return Fn.ObjectProperty(a(0), a(1))
                 Case "isnumeric"

@@ -174,8 +174,8 @@ Namespace SqlServerStandIn
             Dim i = 0
             While i < ts.Count
                 Dim t = ts(i)
-                Dim call0 = t.IsName AndAlso Not t.Quoted AndAlso At(ts, i + 1).IsOp("(")
-                Dim empty = call0 AndAlso At(ts, i + 2).IsOp(")")
+                Dim isCall = t.IsName AndAlso Not t.Quoted AndAlso At(ts, i + 1).IsOp("(")
+                Dim empty = isCall AndAlso At(ts, i + 2).IsOp(")")
                 If t.Kind = TokKind.Var AndAlso t.Text.StartsWith("@@") Then
                     Select Case t.Text
                         Case "@@identity" : o.Add(New Tok(TokKind.Var, "@__identity"))
@@ -193,10 +193,10 @@ Namespace SqlServerStandIn
                 ElseIf (empty AndAlso t.KwAny("GETDATE", "SYSDATETIME", "GETUTCDATE", "SYSUTCDATETIME")) OrElse t.Kw("CURRENT_TIMESTAMP") Then
                     o.AddRange(NowToks(t.KwAny("GETUTCDATE", "SYSUTCDATETIME")))
                     i += If(t.Kw("CURRENT_TIMESTAMP"), 1, 3) : Continue While
-                ElseIf call0 AndAlso t.KwAny("DATEADD", "DATEDIFF", "DATEPART", "DATENAME") AndAlso At(ts, i + 2).IsName AndAlso At(ts, i + 3).IsOp(",") Then
+                ElseIf isCall AndAlso t.KwAny("DATEADD", "DATEDIFF", "DATEPART", "DATENAME") AndAlso At(ts, i + 2).IsName AndAlso At(ts, i + 3).IsOp(",") Then
                     o.Add(Tok.Word("tsql_" & t.Text.ToLowerInvariant())) : o.Add(ts(i + 1)) : o.Add(Tok.Lit(ts(i + 2).Text.ToLowerInvariant()))
                     i += 3 : Continue While
-                ElseIf call0 AndAlso Renames.ContainsKey(t.Text) Then
+                ElseIf isCall AndAlso Renames.ContainsKey(t.Text) Then
                     o.Add(Tok.Word(Renames(t.Text)))
                 Else
                     o.Add(t)
@@ -289,19 +289,19 @@ Namespace SqlServerStandIn
                 If i < 0 Then Return ts
                 from = i + 1
                 If i < 1 OrElse Not ts(i - 1).KwAny("SELECT", "DISTINCT", "ALL") Then Continue Do
-                Dim count As List(Of Tok), stop1 As Integer
+                Dim count As List(Of Tok), topEnd As Integer
                 If At(ts, i + 1).IsOp("(") Then
                     Dim j = Lexer.MatchParen(ts, i + 1)
                     count = ts.GetRange(i + 2, j - i - 2)
-                    stop1 = j + 1
+                    topEnd = j + 1
                 Else
                     count = New List(Of Tok) From {ts(i + 1)}
-                    stop1 = i + 2
+                    topEnd = i + 2
                 End If
-                Dim percent = At(ts, stop1).Kw("PERCENT")
-                If percent Then stop1 += 1
-                If At(ts, stop1).Kw("WITH") AndAlso At(ts, stop1 + 1).Kw("TIES") Then stop1 += 2
-                ts.RemoveRange(i, stop1 - i)
+                Dim percent = At(ts, topEnd).Kw("PERCENT")
+                If percent Then topEnd += 1
+                If At(ts, topEnd).Kw("WITH") AndAlso At(ts, topEnd + 1).Kw("TIES") Then topEnd += 2
+                ts.RemoveRange(i, topEnd - i)
                 If percent Then Continue Do
                 Dim depth = 0, e = i
                 While e < ts.Count
