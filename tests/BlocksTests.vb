@@ -11,8 +11,8 @@ Public Class BlocksTests
     End Sub
 
     ''' <summary>Inserts a block through insert() and gives back its id.</summary>
-    Private Shared Function NewBlock(name As String, template As Integer, Optional p1 As String = "", Optional p3 As String = "") As Integer
-        Return New CLS_BLOQUE With {.DES_BLOQ = name, .CVE_DOC = template, .partialName1 = p1, .partialName3 = p3}.insert()
+    Private Shared Function NewBlock(name As String, template As Integer, Optional partialName1 As String = "", Optional partialName3 As String = "") As Integer
+        Return New CLS_BLOQUE With {.DES_BLOQ = name, .CVE_DOC = template, .partialName1 = partialName1, .partialName3 = partialName3}.insert()
     End Function
 
     Private Function Rows(sql As String) As String

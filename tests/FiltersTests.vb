@@ -51,7 +51,7 @@ Public Class FiltersTests
         Assert.Equal({"NOMBRE|AND|=|An%|1|@NOMBRE_0", "ALTA|OR|>=|" & #2/1/2024#.ToShortDateString & "|0|@ALTA_1"},
                      db.Query("SELECT * FROM TemplateFilters_Det WHERE rtf_id = " & first & " ORDER BY rtfd_id").Rows.Cast(Of DataRow).
                         Select(Function(r) String.Join("|", r("rtfd_field"), r("rtfd_concat"), r("rtfd_operator"), r("rtfd_value"), r("rtfd_ask"), r("rtfd_name"))).ToArray())
-        Assert.Equal({41.ToString, "NOMBRE LIKE @NOMBRE_0", "Clientes", "True"}, {loaded.TEMPLATEID.ToString, loaded.FILTERSELECTION, loaded.FILTERDESCRIPTION, loaded.MODIFIEDQUERY.ToString})
+        Assert.Equal({"41", "NOMBRE LIKE @NOMBRE_0", "Clientes", "True"}, {loaded.TEMPLATEID.ToString, loaded.FILTERSELECTION, loaded.FILTERDESCRIPTION, loaded.MODIFIEDQUERY.ToString})
         Assert.Equal({"NOMBRE|nombre|AND|=|An%|True", "ALTA|alta|OR|>=|" & #2/1/2024#.ToShortDateString & "|False"},
                      loaded.FILTERCOLLECTION.Select(Function(c) String.Join("|", c.nomCampo, c.descCampos, c.cboConcatena.Text, c.cboOperador.SelectedValue,
                         If(c.dtpFiltro.Visible, c.dtpFiltro.Value.ToShortDateString, c.txtFiltro.Text), c.chkPreguntar.Checked)).ToArray())
