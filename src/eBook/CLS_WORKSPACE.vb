@@ -8,7 +8,7 @@ Namespace eBook
 
         Public Property TableName As String = String.Empty
 
-        Private bo As Integer
+        Private _cve_bloq As Integer
 
         Private _book As CLS_BLOQUE
 
@@ -41,16 +41,16 @@ Namespace eBook
         Private tabDetalleC As String = String.Empty
 
         Public Sub New(cve_bloq As Integer)
-            bo = cve_bloq
+            _cve_bloq = cve_bloq
             Init()
         End Sub
 
         Private Sub Init()
             Try
-                If bo > 0 Then
-                    _book = New CLS_BLOQUE(bo)
+                If _cve_bloq > 0 Then
+                    _book = New CLS_BLOQUE(_cve_bloq)
                     TableName = Book.TAB_ENC
-                    _objReport = CLS_Reportes.findByWS(bo)
+                    _objReport = CLS_Reportes.findByWS(_cve_bloq)
                     If chkifTableExists(Book.TAB_ENC & "_" & gUsuario.Iniciales) Then
                         Me.TableName = Book.TAB_ENC & "_" & gUsuario.Iniciales
                         If objReport IsNot Nothing Then
@@ -272,7 +272,7 @@ Namespace eBook
             Return sqlrep
         End Function
 
-        Private Function GetDetailName(sa As String, suc As String, esq As Integer) As String
+        Private Function GetDetailName(detailLetter As String, suc As String, esq As Integer) As String
 
             GetDetailName = Nothing
 
@@ -281,9 +281,9 @@ Namespace eBook
             Dim selectname As String = String.Empty
             Try
 
-                Dim bot As Integer = Me.Book.GetBloquebyNombre(cteb_schA)
+                Dim cveSchA As Integer = Me.Book.GetBloquebyNombre(cteb_schA)
 
-                Dim info As New CLS_BLOQUE(bot)
+                Dim info As New CLS_BLOQUE(cveSchA)
                 tablainfo = Nothing
                 tablainfo = SqlHelper.ExecuteDatatable(String.Concat("Select TABLA From " & info.TAB_ENC, " Where LINEA = " & esq), CONFIG.CONN_STRING_BOOK)
 
@@ -300,7 +300,7 @@ Namespace eBook
 
                 Try
                     GetDetailName = String.Empty
-                    GetDetailName = String.Concat(String.Concat(selectname & sa & cteReptTable, suc), esq.ToString.Trim).ToString
+                    GetDetailName = String.Concat(String.Concat(selectname & detailLetter & cteReptTable, suc), esq.ToString.Trim).ToString
                     GetDetailName = GetDetailName
 
                 Catch ex As Exception
@@ -311,7 +311,7 @@ Namespace eBook
 
         End Function
 
-        Private Function getStructure(bookname As String) As Boolean
+        Private Function getStructure(chain As String) As Boolean
 
             Dim dsFAC_XMLTags As DataSet, RutaArchXML As String
 
@@ -328,7 +328,7 @@ Namespace eBook
                     IO.File.Delete(RutaArchXML)
                 End If
                 ''CreateXMlString
-                CLS_Xml.WriteXMLString(RutaArchXML, bookname)
+                CLS_Xml.WriteXMLString(RutaArchXML, chain)
 
                 dsFAC_XMLTags = New DataSet
 
