@@ -242,7 +242,7 @@ Namespace eBook
 
                         If blocSel Is Nothing Then MessageBox.Show("No existe el bloque " & detalle & " esquema: ", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
 
-                        sqlrep = Replace(sqlrep, Me.tabDetalleA.ToString().ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
+                        sqlrep = Replace(sqlrep, Me.tabDetalleA.ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
 
                         Dim detfrac = GetDetailName(cteDetailB, suc, CInt(esq))
                         If detfrac Is Nothing Then MessageBox.Show("No se definió el bloque de detalle para el workspace en cuestión", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
@@ -252,7 +252,7 @@ Namespace eBook
 
                         If blocSel Is Nothing Then MessageBox.Show("No existe el bloque " & detfrac & " esquema: ", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
 
-                        sqlrep = Replace(sqlrep, Me.tabDetalleB.ToString().ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
+                        sqlrep = Replace(sqlrep, Me.tabDetalleB.ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
 
                         Dim det_R3 = GetDetailName(cteDetailC, suc, CInt(esq))
                         If det_R3 Is Nothing Then MessageBox.Show("No se definió el bloque de detalle para el workspace en cuestión", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
@@ -262,7 +262,7 @@ Namespace eBook
 
                         If blocSel Is Nothing Then MessageBox.Show("No existe el bloque " & det_R3 & " esquema: ", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
 
-                        sqlrep = Replace(sqlrep, Me.tabDetalleC.ToString().ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
+                        sqlrep = Replace(sqlrep, Me.tabDetalleC.ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
                     Catch ex As Exception
 
                         MessageBox.Show("Error en " & ex.TargetSite.Name & " al ejecutar la Función -> " & ex.Message, "Error del Sistema", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -296,12 +296,11 @@ Namespace eBook
                 MessageBox.Show("Error al obtener los nombres de los bloques de detalle " & ex.Message)
             End Try
 
-            If selectname.ToString.Trim <> String.Empty Then
+            If selectname.Trim <> String.Empty Then
 
                 Try
                     GetDetailName = String.Empty
-                    GetDetailName = String.Concat(String.Concat(selectname & detailLetter & cteReptTable, suc), esq.ToString.Trim).ToString
-                    GetDetailName = GetDetailName
+                    GetDetailName = String.Concat(String.Concat(selectname & detailLetter & cteReptTable, suc), esq.ToString.Trim)
 
                 Catch ex As Exception
                     MessageBox.Show("Error al obtener los nombres de los bloques de detalle " & ex.Message)
@@ -351,11 +350,11 @@ Namespace eBook
                                 Dim Sel_bloq As New CLS_BLOQUE(CInt(cve_bloq))
                                 Dim aka As String = Sel_bloq.DES_BLOQ
                                 Dim selectwhat As String = String.Empty
-                                If aka.ToString.Trim.Length = 13 Then
+                                If aka.Trim.Length = 13 Then
                                     selectwhat = Mid(aka, 4, 1)
                                 End If
 
-                                If aka.ToString.Trim.Length = 12 Then
+                                If aka.Trim.Length = 12 Then
                                     selectwhat = Mid(aka, 3, 1)
                                 End If
 
