@@ -388,26 +388,22 @@ Namespace eBook
         End Property
         Public ReadOnly Property sqlCamposENC() As String
             Get
-                Dim strTmp As String = "Select B.CVE_BLOQ, B.DES_BLOQ, B.CVE_DOC, B.FHA_CREA, B.FHA_CIERR, B.FOL_INIT,B.FOL_ACT," _
+                Return "Select B.CVE_BLOQ, B.DES_BLOQ, B.CVE_DOC, B.FHA_CREA, B.FHA_CIERR, B.FOL_INIT,B.FOL_ACT," _
                                 & "B.ESTATUS, B.ULT_PASW, B.ULT_ACC, B.Reporte,B.PUESTO, B.BLQXMES, B.REPBLQ, B.PROOPC, B.PAROPC, " _
                                 & "B.PROOBG, B.PAROBG, B.BOOKVIRTUAL, B.AREATRABAJO, INTERNO, EXCEL, (select TRACKING_ID FROM BOOK_MISSION_LINK WHERE REPORT_ID = B.CVE_DOC and ESTATUS = 'A') AS RELATED_FILE, B.EXCEL, B.List_Id1, B.List_Id2, B.PareNames1, B.PareNames2, B.PareNames3, B.PareNames4, B.PareNames5, B.folder " _
                                 & "FROM BLOQUES B " _
                                 & IIf(_cve_bloq > 0, " WHERE B.CVE_BLOQ=" & _cve_bloq, "")
-
-                Return strTmp
 
             End Get
 
         End Property
         Public ReadOnly Property sqlCamposDET() As String
             Get
-                Dim strTmp As String = "Select B.CVE_BLOQ, B.DES_BLOQ, B.CVE_DOC, B.FHA_CREA, B.FHA_CIERR, B.FOL_INIT,B.FOL_ACT, " _
+                Return "Select B.CVE_BLOQ, B.DES_BLOQ, B.CVE_DOC, B.FHA_CREA, B.FHA_CIERR, B.FOL_INIT,B.FOL_ACT, " _
                                 & "B.ESTATUS, B.ULT_PASW, B.ULT_ACC, B.Reporte, B.PUESTO, B.BLQXMES, B.REPBLQ, B.PROOPC, B.PAROPC, " _
                                 & "B.PROOBG, B.PAROBG, B.BOOKVIRTUAL, B.AREATRABAJO, INTERNO, EXCEL " _
                                 & "FROM BLOQUES B " _
                                 & IIf(_cve_bloq > 0, " WHERE B.CVE_BLOQ=" & _cve_bloq, "")
-
-                Return strTmp
 
             End Get
 
@@ -1082,8 +1078,7 @@ limpiar:
 
                 If (CONFIG IsNot Nothing) AndAlso (CONFIG.CONN_STRING_BOOK <> String.Empty) Then
                     If es_AreaTrabajo Then
-                        Dim table As DataTable = SqlHelper.ExecuteDatatable("SELECT * FROM eLbMisProcess" & CStr(_cve_bloq), CONFIG.CONN_STRING_BOOK)
-                        _result = table
+                        _result = SqlHelper.ExecuteDatatable("SELECT * FROM eLbMisProcess" & CStr(_cve_bloq), CONFIG.CONN_STRING_BOOK)
                     Else
                         MessageBox.Show("El Bloque no esta configurado como área de trabajo, no se pueden hacer acutalizaciones del área de trabajo.", "MINETRA", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
@@ -1278,7 +1273,7 @@ limpiar:
         ''' <param name="bookName">Book name to get the id</param>
         '''<returns>id of the book or -1 if it doesn't exist.</returns>
         Public Shared Function getBookIdFromName(ByVal bookName As String) As Integer
-            Return getInternalBookId((bookName))
+            Return getInternalBookId(bookName)
         End Function
 
         ''' <summary>
