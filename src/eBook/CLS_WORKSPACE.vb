@@ -8,7 +8,7 @@ Namespace eBook
 
         Public Property TableName As String = String.Empty
 
-        Private bo As Integer
+        Private _cve_bloq As Integer
 
         Private _book As CLS_BLOQUE
 
@@ -41,16 +41,16 @@ Namespace eBook
         Private tabDetalleC As String = String.Empty
 
         Public Sub New(cve_bloq As Integer)
-            bo = cve_bloq
+            _cve_bloq = cve_bloq
             Init()
         End Sub
 
         Private Sub Init()
             Try
-                If bo > 0 Then
-                    _book = New CLS_BLOQUE(bo)
+                If _cve_bloq > 0 Then
+                    _book = New CLS_BLOQUE(_cve_bloq)
                     TableName = Book.TAB_ENC
-                    _objReport = CLS_Reportes.findByWS(bo)
+                    _objReport = CLS_Reportes.findByWS(_cve_bloq)
                     If chkifTableExists(Book.TAB_ENC & "_" & gUsuario.Iniciales) Then
                         Me.TableName = Book.TAB_ENC & "_" & gUsuario.Iniciales
                         If objReport IsNot Nothing Then
@@ -242,7 +242,7 @@ Namespace eBook
 
                         If blocSel Is Nothing Then MessageBox.Show("No existe el bloque " & detalle & " esquema: ", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
 
-                        sqlrep = Replace(sqlrep, Me.tabDetalleA.ToString().ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
+                        sqlrep = Replace(sqlrep, Me.tabDetalleA.ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
 
                         Dim detfrac = GetDetailName(cteDetailB, suc, CInt(esq))
                         If detfrac Is Nothing Then MessageBox.Show("No se definió el bloque de detalle para el workspace en cuestión", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
@@ -252,7 +252,7 @@ Namespace eBook
 
                         If blocSel Is Nothing Then MessageBox.Show("No existe el bloque " & detfrac & " esquema: ", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
 
-                        sqlrep = Replace(sqlrep, Me.tabDetalleB.ToString().ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
+                        sqlrep = Replace(sqlrep, Me.tabDetalleB.ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
 
                         Dim det_R3 = GetDetailName(cteDetailC, suc, CInt(esq))
                         If det_R3 Is Nothing Then MessageBox.Show("No se definió el bloque de detalle para el workspace en cuestión", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
@@ -262,7 +262,7 @@ Namespace eBook
 
                         If blocSel Is Nothing Then MessageBox.Show("No existe el bloque " & det_R3 & " esquema: ", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information) : Exit Function
 
-                        sqlrep = Replace(sqlrep, Me.tabDetalleC.ToString().ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
+                        sqlrep = Replace(sqlrep, Me.tabDetalleC.ToUpper(), blocSel.TAB_ENC, 1, -1, CompareMethod.Binary)
                     Catch ex As Exception
 
                         MessageBox.Show("Error en " & ex.TargetSite.Name & " al ejecutar la Función -> " & ex.Message, "Error del Sistema", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -272,7 +272,7 @@ Namespace eBook
             Return sqlrep
         End Function
 
-        Private Function GetDetailName(sa As String, suc As String, esq As Integer) As String
+        Private Function GetDetailName(detailLetter As String, suc As String, esq As Integer) As String
 
             GetDetailName = Nothing
 
@@ -281,9 +281,9 @@ Namespace eBook
             Dim selectname As String = String.Empty
             Try
 
-                Dim bot As Integer = Me.Book.GetBloquebyNombre(cteb_schA)
+                Dim cveSchA As Integer = Me.Book.GetBloquebyNombre(cteb_schA)
 
-                Dim info As New CLS_BLOQUE(bot)
+                Dim info As New CLS_BLOQUE(cveSchA)
                 tablainfo = Nothing
                 tablainfo = SqlHelper.ExecuteDatatable(String.Concat("Select TABLA From " & info.TAB_ENC, " Where LINEA = " & esq), CONFIG.CONN_STRING_BOOK)
 
@@ -296,12 +296,11 @@ Namespace eBook
                 MessageBox.Show("Error al obtener los nombres de los bloques de detalle " & ex.Message)
             End Try
 
-            If selectname.ToString.Trim <> String.Empty Then
+            If selectname.Trim <> String.Empty Then
 
                 Try
                     GetDetailName = String.Empty
-                    GetDetailName = String.Concat(String.Concat(selectname & sa & cteReptTable, suc), esq.ToString.Trim).ToString
-                    GetDetailName = GetDetailName
+                    GetDetailName = String.Concat(String.Concat(selectname & detailLetter & cteReptTable, suc), esq.ToString.Trim)
 
                 Catch ex As Exception
                     MessageBox.Show("Error al obtener los nombres de los bloques de detalle " & ex.Message)
@@ -311,7 +310,7 @@ Namespace eBook
 
         End Function
 
-        Private Function getStructure(bookname As String) As Boolean
+        Private Function getStructure(chain As String) As Boolean
 
             Dim dsFAC_XMLTags As DataSet, RutaArchXML As String
 
@@ -328,7 +327,7 @@ Namespace eBook
                     IO.File.Delete(RutaArchXML)
                 End If
                 ''CreateXMlString
-                CLS_Xml.WriteXMLString(RutaArchXML, bookname)
+                CLS_Xml.WriteXMLString(RutaArchXML, chain)
 
                 dsFAC_XMLTags = New DataSet
 
@@ -351,11 +350,11 @@ Namespace eBook
                                 Dim Sel_bloq As New CLS_BLOQUE(CInt(cve_bloq))
                                 Dim aka As String = Sel_bloq.DES_BLOQ
                                 Dim selectwhat As String = String.Empty
-                                If aka.ToString.Trim.Length = 13 Then
+                                If aka.Trim.Length = 13 Then
                                     selectwhat = Mid(aka, 4, 1)
                                 End If
 
-                                If aka.ToString.Trim.Length = 12 Then
+                                If aka.Trim.Length = 12 Then
                                     selectwhat = Mid(aka, 3, 1)
                                 End If
 
