@@ -1,6 +1,6 @@
 Namespace eBook.EntityObjects.InternalBooks
 ''' <summary>
-''' Signer group record: workflow step, filter, digitizer folder and integrator button flags.
+''' One forum topic. FieldName holds the column its Topic is stored under.
 ''' </summary>
 Public Class CLS_ForumTopicInfo
 

@@ -1,6 +1,9 @@
 Imports LORVAVEX.MINETRA.ProcLorvavex.eBook.EntityObjects.Procesos.FirmasElectronicas
 
 Namespace eBook.EntityObjects.InternalBooks
+''' <summary>
+''' Signer group record: workflow step, filter, digitizer folder and integrator button flags.
+''' </summary>
 Public Class CLS_GruposFirmantesInfo
 
    Property Id As Integer
