@@ -182,7 +182,7 @@ Namespace eBook.EntityObjects.Facturak
         Public Property AllowImportUnauthorized As Boolean = False
         Public Property ImportCFDIdentity As Boolean = False
         Public Property SendCFDIToMinetra As Boolean = True
-        Public Property ImportProcessPrefacturas As Integer = 0
+        Public Property ImportProcessPrefacturas As Integer = CLS_GeneralConfigInfo.eImportProcessPrefacturas.Ninguno
         ''' <summary>
         ''' Defaults to the same folder as ImportedDirectory. The two only differ once one of them
         ''' is set.
@@ -217,7 +217,7 @@ Namespace eBook.EntityObjects.Facturak
         Public Property IdGuardataProject As Integer
         Public Property IsAutomaticSending2Guardata As Boolean = False
         Public Property SavePDFInDB As Boolean = False
-        Public Property ImportProcessSortBy As Integer = 0
+        Public Property ImportProcessSortBy As Integer = CLS_GeneralConfigInfo.eImportProcessSortBy.RFC
         Public Property FieldsOperation As String = String.Empty
         Public Property IsPDFRequired As Boolean = False
         Public Property FormatOutputName As String = String.Empty
@@ -241,7 +241,7 @@ Namespace eBook.EntityObjects.Facturak
         ''' Held as Integer even though eCxC_IdProcesoDeContabilizacion exists. A number outside
         ''' that enum's range is not rejected here.
         ''' </summary>
-        Public Property idCxCProcesoDeContabilizacion As Integer = 0
+        Public Property idCxCProcesoDeContabilizacion As Integer = CLS_GeneralConfigInfo.eCxC_IdProcesoDeContabilizacion.CxC_FacturakStandard
         Public Property SeriePAGDefault As String = LORVAVEX.COMUN.k_SeriePagDefault
         Public Property TipoPagoClientes As eTipoClientePago = CLS_GeneralConfigInfo.eTipoClientePago.DefaultC
         Public Property CorreosPago As String = String.Empty
