@@ -9,7 +9,7 @@ public class frmInputTemplateFilters
     ''' <summary>
     ''' Setting DialogResult closes a modal dialog and returns OK to ShowDialog.
     ''' </summary>
-    Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAplicar.Click
+    Private Sub btnAplicar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAplicar.Click
         Me.DialogResult = DialogResult.OK
     End Sub
 
