@@ -592,7 +592,7 @@ Public Class CLS_TEMPLATEFILTERS
 
         Dim ctrlCollection(-1) As CTRL_FILTRO
         Dim dt As DataTable
-        Dim controls As CTRL_FILTRO
+        Dim filterCtrl As CTRL_FILTRO
         Dim panel_ctrls As Panel = Nothing
 
         Dim index As Integer = 0
@@ -609,27 +609,27 @@ Public Class CLS_TEMPLATEFILTERS
                         ReDim Preserve ctrlCollection(ctrlCollection.Length)
                         ctrlCollection(ctrlCollection.Length - 1) = New CTRL_FILTRO(panel_ctrls, row.Item("rtfd_field").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_typesec").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, 0, index)
 
-                        controls = ctrlCollection(ctrlCollection.Length - 1)
+                        filterCtrl = ctrlCollection(ctrlCollection.Length - 1)
 
-                        controls.cboConcatena.SelectedIndex = controls.cboConcatena.FindString(row.Item("rtfd_concat").ToString.Trim)                ' Concatena
-                        controls.cboOperador.SelectedValue = row.Item("rtfd_operator").ToString.Trim                                                  ' Operador()
-                        controls.OPERATOR = row.Item("rtfd_operator").ToString.Trim
+                        filterCtrl.cboConcatena.SelectedIndex = filterCtrl.cboConcatena.FindString(row.Item("rtfd_concat").ToString.Trim)                ' Concatena
+                        filterCtrl.cboOperador.SelectedValue = row.Item("rtfd_operator").ToString.Trim                                                  ' Operador()
+                        filterCtrl.OPERATOR = row.Item("rtfd_operator").ToString.Trim
                         If row.Item("rtfd_typefield").ToString.Trim.ToUpper = cte_enumTipoDato.fecha Then
                             If Not IsDBNull(row.Item("rtfd_value").ToString.Trim) AndAlso IsDate(row.Item("rtfd_value").ToString.Trim) Then
 
                                 Dim dt1 As Date = CDate(row.Item("rtfd_value").ToString.Trim)
 
-                                controls.dtpFiltro.Value = dt1                                                  ' Primer valor
+                                filterCtrl.dtpFiltro.Value = dt1                                                  ' Primer valor
                             End If
                         Else
-                            controls.txtFiltro.Text = row.Item("rtfd_value").ToString.Trim                                             ' Primer valor
+                            filterCtrl.txtFiltro.Text = row.Item("rtfd_value").ToString.Trim                                             ' Primer valor
                         End If
 
-                        If Not IsDBNull(row.Item("rtfd_ask")) Then controls.chkPreguntar.Checked = row.Item("rtfd_ask")                                      ' Pregunto
-                        controls.DisplayBotonCerrar = True
-                        controls.DisplaychkPreguntar = True
+                        If Not IsDBNull(row.Item("rtfd_ask")) Then filterCtrl.chkPreguntar.Checked = row.Item("rtfd_ask")                                      ' Pregunto
+                        filterCtrl.DisplayBotonCerrar = True
+                        filterCtrl.DisplaychkPreguntar = True
 
-                        controls = Nothing
+                        filterCtrl = Nothing
                         index += 1
 
                     Next
@@ -666,7 +666,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                 If rows.Length > 0 Then
 
-                    Dim controls As New frmInputTemplateFilters
+                    Dim frmFilters As New frmInputTemplateFilters
 
                     Dim rowsNumber As Integer = dt.Rows.Count - 1
                     Dim row As DataRow
@@ -679,7 +679,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                             row = dt.Rows(i)
 
-                            Dim Ctrl As New CTRL_SELFILTRO(controls.pnlPanel, row.Item("rtfd_name").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_operator").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, String.Empty, row.Item("rtfd_field").ToString.Trim, controls.StaBar)
+                            Dim Ctrl As New CTRL_SELFILTRO(frmFilters.pnlPanel, row.Item("rtfd_name").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_operator").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, String.Empty, row.Item("rtfd_field").ToString.Trim, frmFilters.StaBar)
                             Ctrl.addControl()
 
                             h = Ctrl.Height
@@ -687,15 +687,15 @@ Public Class CLS_TEMPLATEFILTERS
                         End If
                     Next
 
-                    controls.Size = New Drawing.Size(controls.Size.Width, (rows.Length * h) + 200)
-                    controls.ShowDialog()
+                    frmFilters.Size = New Drawing.Size(frmFilters.Size.Width, (rows.Length * h) + 200)
+                    frmFilters.ShowDialog()
 
-                    If controls.DialogResult <> DialogResult.OK Then
+                    If frmFilters.DialogResult <> DialogResult.OK Then
                         Return String.Empty
                     Else
                         If Not IsDBNull(dtEnc.Rows(0).Item("rtf_modified_query")) AndAlso dtEnc.Rows(0).Item("rtf_modified_query") Then
                             sFilters = dtEnc.Rows(0).Item("rtf_filter").ToString.Trim
-                            For Each ctrolBuild As CTRL_SELFILTRO In controls.pnlPanel.Controls
+                            For Each ctrolBuild As CTRL_SELFILTRO In frmFilters.pnlPanel.Controls
                                 ctrlFType = ctrolBuild.tipoCampo.Trim.ToUpper
                                 If ctrlFType = cte_enumTipoDato.texto _
                                     OrElse ctrlFType = cte_enumTipoDato.numeros Then
@@ -725,7 +725,7 @@ Public Class CLS_TEMPLATEFILTERS
                                         CTRLPrg1 = Nothing
                                     End If
 
-                                    For Each Ctrol As CTRL_SELFILTRO In controls.pnlPanel.Controls
+                                    For Each Ctrol As CTRL_SELFILTRO In frmFilters.pnlPanel.Controls
                                         If Ctrol.nomFiltro.Trim.ToUpper = r.Item("rtfd_name").ToString.Trim.ToUpper Then
                                             CTRLPrg1 = Ctrol
                                             Exit For
@@ -826,7 +826,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                 If rows.Length > 0 Then
 
-                    Dim controls As New frmInputTemplateFilters
+                    Dim frmFilters As New frmInputTemplateFilters
 
                     Dim rowsNumber As Integer = dt.Rows.Count - 1
                     Dim row As DataRow
@@ -839,7 +839,7 @@ Public Class CLS_TEMPLATEFILTERS
 
                             row = dt.Rows(i)
 
-                            Dim Ctrl As New CTRL_SELFILTRO(controls.pnlPanel, row.Item("rtfd_name").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_operator").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, String.Empty, row.Item("rtfd_field").ToString.Trim, controls.StaBar)
+                            Dim Ctrl As New CTRL_SELFILTRO(frmFilters.pnlPanel, row.Item("rtfd_name").ToString.Trim, row.Item("rtfd_descfield").ToString.Trim, row.Item("rtfd_operator").ToString.Trim, row.Item("rtfd_typefield").ToString.Trim, String.Empty, row.Item("rtfd_field").ToString.Trim, frmFilters.StaBar)
                             Ctrl.addControl()
 
                             h = Ctrl.Height
@@ -847,15 +847,15 @@ Public Class CLS_TEMPLATEFILTERS
                         End If
                     Next
 
-                    controls.Size = New Drawing.Size(controls.Size.Width, (rows.Length * h) + 200)
-                    controls.ShowDialog()
+                    frmFilters.Size = New Drawing.Size(frmFilters.Size.Width, (rows.Length * h) + 200)
+                    frmFilters.ShowDialog()
 
-                    If controls.DialogResult <> DialogResult.OK Then
+                    If frmFilters.DialogResult <> DialogResult.OK Then
                         Return String.Empty
                     Else
                         If Not IsDBNull(dtEnc.Rows(0).Item("rtf_modified_query")) AndAlso dtEnc.Rows(0).Item("rtf_modified_query") Then
                             sFilters = dtEnc.Rows(0).Item("rtf_filter").ToString.Trim
-                            For Each ctrolBuild As CTRL_SELFILTRO In controls.pnlPanel.Controls
+                            For Each ctrolBuild As CTRL_SELFILTRO In frmFilters.pnlPanel.Controls
                                 ctrlFType = ctrolBuild.tipoCampo.Trim.ToUpper
                                 If ctrlFType = cte_enumTipoDato.texto _
                                     OrElse ctrlFType = cte_enumTipoDato.numeros Then
@@ -887,7 +887,7 @@ Public Class CLS_TEMPLATEFILTERS
                                         CTRLPrg1.Dispose()
                                         CTRLPrg1 = Nothing
                                     End If
-                                    For Each Ctrol As CTRL_SELFILTRO In controls.pnlPanel.Controls
+                                    For Each Ctrol As CTRL_SELFILTRO In frmFilters.pnlPanel.Controls
                                         If Ctrol.nomFiltro.Trim.ToUpper = r.Item("rtfd_name").ToString.Trim.ToUpper Then
                                             CTRLPrg1 = Ctrol
                                             Exit For
