@@ -15,7 +15,7 @@ Public Class CTRL_REPORTBOOKSINFO
     Private _Books As DataTable
     '/////////////////////////////////
     Private _ModBooks As DataTable
-    Private Panel1 As Panel
+    Private _pnlContainer As Panel
     '/////////////////////////////////
 
 #End Region
@@ -33,7 +33,7 @@ Public Class CTRL_REPORTBOOKSINFO
         '/////////////////////////////////
         _ReportChain = ReportChain
         ' addControl adds this control to pnlContainer.
-        Panel1 = pnlContainer
+        _pnlContainer = pnlContainer
         '/////////////////////////////////
         _Books = New DataTable
         ' UpdateBooks casts Class_Book to CLS_BLOQUE and reads ForDeleted, so any table given to
@@ -173,7 +173,7 @@ Public Class CTRL_REPORTBOOKSINFO
 
             'Agrega control Report Info al formulario
             '----------------------------------------
-            Panel1.Controls.Add(Me)
+            _pnlContainer.Controls.Add(Me)
 
         Catch ex As Exception
             MessageBox.Show("Problemas al agregar libros a reportados." & ex.TargetSite.Name & " : " & ex.Message, "Aviso", _
