@@ -51,7 +51,6 @@ Public Class CLS_SESS_VARS
     End Sub
     Public Function getVar(ByVal varName As String, ByRef found As Boolean) As String
         found = False
-        Dim _result As String
         Dim sqlstring As String = "select * from [user_sessions_vars]" & _
             " where SessionId=" & Me.SESSIONID & " and VarName='" & ModFunciones.sqlEscape(varName.Trim.ToUpper) & "'"
         Dim resultado As DataTable
@@ -59,8 +58,7 @@ Public Class CLS_SESS_VARS
             resultado = SqlHelper.ExecuteDatatable(sqlstring, ConnectionString)
             If resultado.Rows.Count > 0 Then
                 found = True
-                _result = resultado.Rows(0).Item("VarValue")
-                Return _result
+                Return resultado.Rows(0).Item("VarValue")
             End If
             found = False
             Return (String.Empty)

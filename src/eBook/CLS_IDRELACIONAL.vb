@@ -15,7 +15,6 @@ Public Class CLS_IDRELACIONAL
             conn.Open()
             comm = New SqlCommand
             comm.Connection = conn
-            Dim Time As Integer = comm.Connection.ConnectionTimeout
             ' Seconds the procedure may run. This is separate from the connection-open timeout.
             comm.CommandTimeout = 99
             comm.CommandText = "INSERTAR_A_LA_TABLA_IDRELACIONAL"
@@ -45,7 +44,6 @@ Public Class CLS_IDRELACIONAL
             conn.Open()
             comm = New SqlCommand
             comm.Connection = conn
-            Dim Time As Integer = comm.Connection.ConnectionTimeout
             comm.CommandTimeout = 99
             comm.CommandText = "ACTUALIZAR_ID_RELACIONAL"
             comm.CommandType = CommandType.StoredProcedure

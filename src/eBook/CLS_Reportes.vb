@@ -349,8 +349,7 @@ Namespace eBook
             Try
                 idReporte = SqlHelper.ExecuteScalar(My.Resources.ID_RTP_BOOKS & cve_bloq, CONFIG.CONN_STRING_BOOK)
                 If idReporte > 0 Then
-                    Dim objRep As New CLS_Reportes(idReporte)
-                    objResultado = objRep
+                    objResultado = New CLS_Reportes(idReporte)
                 End If
             Catch ex As Exception
                 MessageBox.Show(My.Resources.ERR_METHODS + ex.TargetSite.Name + My.Resources.CAUSA + ex.Message, My.Resources.EXCEPTION, MessageBoxButtons.OK, MessageBoxIcon.Error)
