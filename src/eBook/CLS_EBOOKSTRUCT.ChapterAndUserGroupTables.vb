@@ -185,7 +185,7 @@ Namespace eBook
                     .Rows.Add(NewRow)
                     ' The result is assigned only after every row is added, so a throw part way
                     ' never returns a half-built table.
-                    TABLA_TBL_CHAPTER_REVISIONS = CType(lObjTable, DatabaseSchemaDataTable)
+                    TABLA_TBL_CHAPTER_REVISIONS = lObjTable
                 End With
             Catch ex As Exception
                 ' MessageBox.Show is modal and needs a UI thread. After it closes, the function
@@ -282,7 +282,7 @@ Namespace eBook
                     .Rows.Add(NewRow)
                     ' The result is set only after all rows are added. On an exception it stays
                     ' Nothing.
-                    TABLA_TBL_USERS_EBOOKS = CType(lObjTable, DatabaseSchemaDataTable)
+                    TABLA_TBL_USERS_EBOOKS = lObjTable
                 End With
             Catch ex As Exception
                 MessageBox.Show("Ocurrió un error al crear la tabla TBL_USERS_EBOOKS ===> " & ex.Message)
@@ -382,7 +382,7 @@ Namespace eBook
                         .InitializeQuery = String.Empty
                     End With
                     .Rows.Add(NewRow)
-                    TABLA_TBL_EBOOKS_CHAPTERS = CType(lObjTable, DatabaseSchemaDataTable)
+                    TABLA_TBL_EBOOKS_CHAPTERS = lObjTable
                 End With
             Catch ex As Exception
                 MessageBox.Show("Ocurrió un error al crear la tabla TBL_EBOOKS_CHAPTERS ===> " & ex.Message)
@@ -504,7 +504,7 @@ Namespace eBook
                     .Rows.Add(NewRow)
                     ' As in the other builders, this assignment is the only place the result is
                     ' set, so any earlier exception leaves it Nothing.
-                    TABLA_TBL_GROUPS_OF_USERS = CType(lObjTable, DatabaseSchemaDataTable)
+                    TABLA_TBL_GROUPS_OF_USERS = lObjTable
                 End With
             Catch ex As Exception
                 MessageBox.Show("Ocurrió un error al crear la tabla TBL_GROUPS_OF_USERS ===> " & ex.Message)

@@ -24,7 +24,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             oDatabaseSchemaDataTable = New DatabaseSchemaDataTable With {.TableName = "EBOOK_MODEL"}
 
             'Definición de la tabla
-            Dim oDataTable As DataTable = CType(oDatabaseSchemaDataTable, DataTable)
+            Dim oDataTable As DataTable = oDatabaseSchemaDataTable
 
             'Agrega un el contenido de la tabla a imprimir
             oDatabaseSchemaRow = CType(oDataTable.NewRow, DatabaseSchemaRow) : With oDatabaseSchemaRow
@@ -312,7 +312,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             oDatabaseSchemaDataTable = New DatabaseSchemaDataTable With {.TableName = "EBOOK_OBJECTS"}
 
             'Definición de la tabla
-            Dim oDataTable As DataTable = CType(oDatabaseSchemaDataTable, DataTable)
+            Dim oDataTable As DataTable = oDatabaseSchemaDataTable
 
             'Agrega un el contenido de la tabla a imprimir
             oDatabaseSchemaRow = CType(oDataTable.NewRow, DatabaseSchemaRow) : With oDatabaseSchemaRow
@@ -461,7 +461,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             oDatabaseSchemaDataTable = New DatabaseSchemaDataTable With {.TableName = "EBOOK_MULTIMEDIAS"}
 
             'Definición de la tabla
-            Dim oDataTable As DataTable = CType(oDatabaseSchemaDataTable, DataTable)
+            Dim oDataTable As DataTable = oDatabaseSchemaDataTable
 
             'Agrega un el contenido de la tabla a imprimir
             oDatabaseSchemaRow = CType(oDataTable.NewRow, DatabaseSchemaRow) : With oDatabaseSchemaRow

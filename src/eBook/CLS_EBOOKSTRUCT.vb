@@ -97,7 +97,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             dataTable.Rows.Add(newRow)
             ' result is set only after every row has been added. A failure partway through
             ' therefore never hands back a half-built layout, only Nothing.
-            result = CType(databaseSchemaDataTable, LORVAVEX.PROCNASA.Data.GeneralTables.DatabaseSchemaDataTable)
+            result = databaseSchemaDataTable
             Return result
         Catch ex As System.Exception
             ' The prefix repeats the TableName literal so the message shows which layout failed.
@@ -419,7 +419,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             dataTable.Rows.Add(newRow)
             ' As in the attachment layout, result is assigned only after all columns are added, so
             ' a partial layout is never returned.
-            result = CType(databaseSchemaDataTable, LORVAVEX.PROCNASA.Data.GeneralTables.DatabaseSchemaDataTable)
+            result = databaseSchemaDataTable
             Return result
         Catch ex As System.Exception
             MessageBox.Show("eBookDataTable " & ex.Message)
@@ -531,7 +531,7 @@ Partial Public Class CLS_EBOOKSTRUCT
             newRow.InitializeQuery = String.Empty
             dataTable.Rows.Add(newRow)
             ' result is set only once all columns are in place. The Catch path leaves it Nothing.
-            result = CType(databaseSchemaDataTable, LORVAVEX.PROCNASA.Data.GeneralTables.DatabaseSchemaDataTable)
+            result = databaseSchemaDataTable
             Return result
         Catch ex As System.Exception
             ' Unlike the other two methods, this one builds the message with String.Format. The
