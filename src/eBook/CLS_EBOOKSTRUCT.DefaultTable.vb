@@ -177,7 +177,7 @@ Partial Public Class CLS_EBOOKSTRUCT
 
                 aRow = .NewRow
                 aRow.FieldName = ksFLD_CUSTOMDATA
-                aRow.SQLTypeName = ksTYPE_MEMO_MAYBE_FALSE
+                aRow.SQLTypeName = ksTYPE_MEMO
                 aRow.DefaultValue = String.Empty
                 aRow.AllowNull = True
                 aRow.IsIdentity = False

@@ -21,7 +21,6 @@ Namespace eBook
         Public Const ksTYPE_UNICODE_SMALL_TEXT As String = "nvarchar(50)"
         Public Const ksTYPE_TEXT As String = "varchar(255)"
         Public Const ksTYPE_MEMO As String = "text"
-        Public Const ksTYPE_MEMO_MAYBE_FALSE As String = ksTYPE_MEMO
         Public Const ksTYPE_DATETIME As String = "datetime"
         Public Const ksTYPE_DATE As String = "date"
 
