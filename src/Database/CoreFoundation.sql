@@ -166,7 +166,7 @@ CREATE TABLE [TabGroupsBook] (
 )
 GO
 
--- Prompt configuration and spreadsheet import settings (CLS_CONFIGIMPORTEXCEL, CLS_FILE_VIRTUAL_CNF, model.vb)
+-- Prompt configuration and spreadsheet import settings (CLS_CONFIGIMPORTEXCEL, CLS_FILE_VIRTUAL_CNF, CLS_EXCEL_IMPORT_CNF)
 -- hdr0000 holds the id of the config book, the block whose TAB_ENC is the prompt table.
 CREATE TABLE [hdr0000] (
     [bookId] INT NOT NULL
