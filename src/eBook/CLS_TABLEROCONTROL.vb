@@ -636,7 +636,7 @@ Public Class CLS_TABLEROCONTROL
                             niveltmp = 1
                             filasInferior = getFilaSup(filasTmp(n.a(396788183)).ToString.Trim, filasTmp(n.a(396788174)).ToString.Trim)
                             Dim FilasSup As Data.DataTable = getFilaSup(filasTmp(n.a(396788003)).ToString.Trim, filasTmp(n.a(396788008)).ToString.Trim)
-                            getTotals(niveltmp, filasInferior)
+                            getSubtraction(niveltmp, filasInferior)
                             If Not IsDBNull(filasTmp(n.a(396788161))) Then
                                 saveNeedResultInStack(filasInferior, filasTmp(n.a(396788161)).ToString.Trim)
                             End If
@@ -738,7 +738,7 @@ Public Class CLS_TABLEROCONTROL
                             filasInferior = getFilaSup(filasTmp(n.a(396788183)).ToString.Trim, filasTmp(n.a(396788174)).ToString.Trim)
                             Dim FilasSup As Data.DataTable = getFilaSup(filasTmp(n.a(396788003)).ToString.Trim, filasTmp(n.a(396788008)).ToString.Trim)
                             fillInfodashBoard(FilaGral, filasInferior, FilasSup)
-                            getTotals(niveltmp, filasInferior)
+                            getSubtraction(niveltmp, filasInferior)
                             If Not IsDBNull(filasTmp(n.a(396788161))) Then
                                 saveNeedResultInStack(filasInferior, filasTmp(n.a(396788161)).ToString.Trim)
                             End If
@@ -1090,7 +1090,7 @@ Public Class CLS_TABLEROCONTROL
             MessageBox.Show(n.a(396789421) & ex.TargetSite.Name & n.a(396774992) & ex.Message, n.a(396775006), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
-    Private Sub getTotals(niveltmp As Integer, filasInferior As Data.DataTable)
+    Private Sub getSubtraction(niveltmp As Integer, filasInferior As Data.DataTable)
         Dim nameColu As String
         Try
             If Not filasInferior Is Nothing AndAlso filasInferior.Rows.Count > 0 AndAlso _DTDETALLETEMP.Tables.Count >= niveltmp Then
@@ -1416,7 +1416,7 @@ Public Class CLS_TABLEROCONTROL
     Private Shared Function generateExcelFile(idTablero As Integer, ByRef idsprocessed As Integer()) As Boolean
         Dim newTab As Data.DataTable
         Dim objRow As Data.DataRow
-        Dim strig1 As String
+        Dim excelFolder As String
         Dim dtTemp As Data.DataTable
         Dim TableroControlobj As CLS_TABLEROCONTROL
         Dim bExcelSaved As Boolean = False
@@ -1444,11 +1444,11 @@ Public Class CLS_TABLEROCONTROL
                 If newTab.Columns.Contains(n.a(396788469)) Then
                     newTab.Columns.Remove(newTab.Columns(n.a(396788469)))
                 End If
-                strig1 = Funciones.mod_path_(Application.StartupPath & n.a(396795243) & [GLOBAL].gUsuario.Login & n.a(396795221))
-                If Not Directory.Exists(strig1) Then
-                    Directory.CreateDirectory(strig1)
+                excelFolder = Funciones.mod_path_(Application.StartupPath & n.a(396795243) & [GLOBAL].gUsuario.Login & n.a(396795221))
+                If Not Directory.Exists(excelFolder) Then
+                    Directory.CreateDirectory(excelFolder)
                 End If
-                If CLS_Excel.Save2ExcelFile(newTab, strig1 & CStr(TableroControlobj.Id) & n.a(396815417) & TableroControlobj.NOMBRE) >= 0 Then
+                If CLS_Excel.Save2ExcelFile(newTab, excelFolder & CStr(TableroControlobj.Id) & n.a(396815417) & TableroControlobj.NOMBRE) >= 0 Then
                     ReDim Preserve idsprocessed(idsprocessed.Length)
                     idsprocessed(idsprocessed.Length - 1) = idTablero
                     If TableroControlobj.WorkSpace.objSessWS.ActualPrompts IsNot Nothing AndAlso TableroControlobj.WorkSpace.objSessWS.ActualPrompts.Trim <> String.Empty Then
@@ -1466,7 +1466,7 @@ Public Class CLS_TABLEROCONTROL
                         For Each rowAux As Data.DataRow In newTab.Rows
                             dtTemp.ImportRow(rowAux)
                         Next
-                        CLS_Excel.Save2ExcelFile(dtTemp, strig1 & Mid(TableroControlobj.WorkSpace.objSessWS.ActualPrompts, 1, 4).Trim & n.a(396815417) & CStr(TableroControlobj.Id) & n.a(396815417) & TableroControlobj.NOMBRE)
+                        CLS_Excel.Save2ExcelFile(dtTemp, excelFolder & Mid(TableroControlobj.WorkSpace.objSessWS.ActualPrompts, 1, 4).Trim & n.a(396815417) & CStr(TableroControlobj.Id) & n.a(396815417) & TableroControlobj.NOMBRE)
                     End If
                     dt = SqlHelper.ExecuteDatatable(n.a(396795011) & TableroControlobj.ARCHIVOCONFIGURACION.Trim & n.a(396795103), [GLOBAL].CONFIG.CONN_STRING_BOOK)
                     If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
