@@ -92,12 +92,12 @@ Namespace eBook
                     ' is "S". For flags S, N, S it becomes {0, 2}. If no flag is "S", it stays
                     ' Nothing. It is built only here, so setting IncludeColumn later does not
                     ' change it.
-                    Dim nDaycont As Integer = 0
+                    Dim codeCount As Integer = 0
                     For i = 1 To cantidad
                         If (IncludeColumn(i - 1) = "S") Then
-                            ReDim Preserve m_arrColumnCode(nDaycont)
-                            m_arrColumnCode(nDaycont) = i - 1
-                            nDaycont = nDaycont + 1
+                            ReDim Preserve m_arrColumnCode(codeCount)
+                            m_arrColumnCode(codeCount) = i - 1
+                            codeCount = codeCount + 1
                         End If
                     Next
                 End If
@@ -177,12 +177,12 @@ Namespace eBook
                     Next
 
 
-                    Dim nDaycont As Integer = 0
+                    Dim codeCount As Integer = 0
                     For i = 1 To cantidad
                         If (IncludeColumn(i - 1) = "S") Then
-                            ReDim Preserve m_arrColumnCode(nDaycont)
-                            m_arrColumnCode(nDaycont) = i - 1
-                            nDaycont = nDaycont + 1
+                            ReDim Preserve m_arrColumnCode(codeCount)
+                            m_arrColumnCode(codeCount) = i - 1
+                            codeCount = codeCount + 1
                         End If
                     Next
                 End If
@@ -333,7 +333,7 @@ Namespace eBook
                       " AND " & CONSTANTS.COLUMN_NAME.TEMPLATE_CODE & " = " & Me.m_templateCode &
                       " AND " & CONSTANTS.COLUMN_NAME.BOOK_NAME & " = '" & SqlText(Me.m_bookName) & "'" & vbCrLf
 
-                Dim Campo As String = "INSERT INTO " & CONSTANTS.TABLE_NAME.CONF & " (" &
+                Dim insertInto As String = "INSERT INTO " & CONSTANTS.TABLE_NAME.CONF & " (" &
                       CONSTANTS.COLUMN_NAME.BOOK_CODE & "," &
                       CONSTANTS.COLUMN_NAME.TEMPLATE_CODE & "," &
                       CONSTANTS.COLUMN_NAME.WORKSHEET_NAME & "," &
@@ -348,7 +348,7 @@ Namespace eBook
                       "VALUES("
 
                 For i As Integer = 1 To Me.m_includeColumn.Length
-                    strSQL &= Campo &
+                    strSQL &= insertInto &
                               Me.m_bookCode & "," &
                               Me.m_templateCode & ",'" &
                               SqlText(Me.m_workSheetName) & "','" &
@@ -393,12 +393,12 @@ Namespace eBook
                 Dim sentence As String = "DECLARE @bookCode INT = (SELECT isnull(max(bookCode), 0) + 1 FROM BookConfiguration)" & vbCrLf & "DELETE FROM BookConfiguration WHERE Templatecode=" & templateId & vbCrLf
                 ' The worksheet name, key column and original column are not in this list, so the
                 ' new rows take the table's defaults for them.
-                Dim deleteInsert As String = "INSERT INTO BookConfiguration([bookCode],[Templatecode],[bookName],[lastImportedDate],[lastFileImported],[incCol],[colNAme],[type]) VALUES"
+                Dim insertInto As String = "INSERT INTO BookConfiguration([bookCode],[Templatecode],[bookName],[lastImportedDate],[lastFileImported],[incCol],[colNAme],[type]) VALUES"
                 Dim n As Integer
                 For n = 1 To dt.Rows.Count
                     ' Every row of one call gets the same bookCode, max(bookCode)+1 taken once
                     ' before the rows (1 on an empty table).
-                    sentence &= deleteInsert & "(@bookCode," & templateId & ",'" &
+                    sentence &= insertInto & "(@bookCode," & templateId & ",'" &
                         SqlText(dt.Rows(n - 1).Item("bookName").ToString.Trim) & "',getdate(), '" &
                         SqlText(dt.Rows(n - 1).Item("lastFileImported").ToString.Trim) & "','" &
                         SqlText(dt.Rows(n - 1).Item("incCol").ToString.Trim) & "','" &
