@@ -66,15 +66,14 @@ Public Class CLS_CONFIGIMPORTEXCEL
     End Function
 
     Public Shared Function deleteConfig(ByVal templateId As Integer) As Integer
-        Dim result, bookId As Integer
+        Dim bookId As Integer
         Dim TableEnc As String
         Try
             bookId = getBookId()
             If bookId > 0 Then
                 Dim oBloque As New CLS_BLOQUE(bookId)
                 TableEnc = oBloque.TAB_ENC.Trim
-                result = SqlHelper.ExecuteNonQuery("delete from " & TableEnc & " where TemplateId = " & templateId, CONFIG.CONN_STRING_BOOK)
-                Return result
+                Return SqlHelper.ExecuteNonQuery("delete from " & TableEnc & " where TemplateId = " & templateId, CONFIG.CONN_STRING_BOOK)
             End If
         Catch ex As Exception
             MessageBox.Show("Error al eliminar la configuracion " & ex.Message)
@@ -83,14 +82,12 @@ Public Class CLS_CONFIGIMPORTEXCEL
 
     End Function
     Public Shared Function deletePrompts(ByVal ReportId As Integer) As Integer
-        Dim result As Integer
         Dim TableEnc As String
         Try
             TableEnc = getConfigReportVarTableName()
 
             If TableEnc.Trim <> String.Empty Then
-                result = SqlHelper.ExecuteNonQuery("delete from " & TableEnc & " where varFieldID = " & ReportId, CONFIG.CONN_STRING_BOOK)
-                Return result
+                Return SqlHelper.ExecuteNonQuery("delete from " & TableEnc & " where varFieldID = " & ReportId, CONFIG.CONN_STRING_BOOK)
             End If
         Catch ex As Exception
             MessageBox.Show("Error al eliminar la configuracion " & ex.Message)
@@ -101,8 +98,7 @@ Public Class CLS_CONFIGIMPORTEXCEL
     Public Shared Function getBookId() As Integer
         Try
             If CONFIG IsNot Nothing AndAlso CONFIG.CONN_STRING_BOOK <> String.Empty Then
-                Dim result As Integer = SqlHelper.ExecuteScalar("select min(bookId) from hdr0000", CONFIG.CONN_STRING_BOOK)
-                Return result
+                Return SqlHelper.ExecuteScalar("select min(bookId) from hdr0000", CONFIG.CONN_STRING_BOOK)
             Else
                 MessageBox.Show("No se ha configurado la conexión al libro en el aplicativo", "MINETRA", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return 0
@@ -202,8 +198,7 @@ Public Class CLS_CONFIGIMPORTEXCEL
     Public Shared Function getConfigReportBookId() As Integer
         Try
             If CONFIG IsNot Nothing AndAlso CONFIG.CONN_STRING_BOOK <> String.Empty Then
-                Dim ResultBookId As Integer = SqlHelper.ExecuteScalar("select BookId from Config where ConfigName = 'BookReport'", CONFIG.CONN_STRING_BOOK)
-                Return ResultBookId
+                Return SqlHelper.ExecuteScalar("select BookId from Config where ConfigName = 'BookReport'", CONFIG.CONN_STRING_BOOK)
             Else
                 MessageBox.Show("No se ha configurado la conexión al libro en el aplicativo", "MINETRA", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
@@ -305,15 +300,13 @@ Public Class CLS_CONFIGIMPORTEXCEL
         Return TableEnc
     End Function
     Public Shared Function getRecordByKey(ByVal helpId As Integer, ByVal key As String) As DataTable
-        Dim result As DataTable
         Try
             Dim objTableEst As New CloushCA.CLS_TAB_EST(helpId)
             If Not objTableEst.DESCRIP.Trim.Length > 0 Then Return Nothing
             Dim strTabnom As String = objTableEst.TABNOM
             Dim strKey As String = objTableEst.CAMPO1
             If Not CONFIG Is Nothing AndAlso CONFIG.CONN_STRING_BOOK <> String.Empty Then
-                result = SqlHelper.ExecuteDatatable("select * from " & strTabnom & " where " & strKey & "='" & Replace(key, "'", "''") & "'", CONFIG.CONN_STRING_BOOK)
-                Return result
+                Return SqlHelper.ExecuteDatatable("select * from " & strTabnom & " where " & strKey & "='" & Replace(key, "'", "''") & "'", CONFIG.CONN_STRING_BOOK)
             Else
                 MessageBox.Show("No se ha configurado la conexión al libro en el aplicativo", "MINETRA", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return Nothing
