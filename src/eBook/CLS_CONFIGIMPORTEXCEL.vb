@@ -321,13 +321,13 @@ Public Class CLS_CONFIGIMPORTEXCEL
 
     Public Shared Function getReportPrompts(ByVal Reportid As Integer) As DataTable
         Dim dt As DataTable
-        Dim SQL As String
+        Dim TableEnc As String
         dt = Nothing
         Try
             If CONFIG IsNot Nothing AndAlso CONFIG.CONN_STRING_BOOK <> String.Empty Then
-                SQL = getConfigReportVarTableName()
-                If SQL.Trim <> String.Empty Then
-                    dt = SqlHelper.ExecuteDatatable("select * from " & SQL & " where varFieldId = " & Reportid, CONFIG.CONN_STRING_BOOK)
+                TableEnc = getConfigReportVarTableName()
+                If TableEnc.Trim <> String.Empty Then
+                    dt = SqlHelper.ExecuteDatatable("select * from " & TableEnc & " where varFieldId = " & Reportid, CONFIG.CONN_STRING_BOOK)
                     Return dt
                 Else
                     MessageBox.Show("Verifique la configuración del libro. Conifg ConfigName = 'BookReportVariables'", "MINETRA", MessageBoxButtons.OK, MessageBoxIcon.Warning)
