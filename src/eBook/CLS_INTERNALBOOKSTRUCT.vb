@@ -88,23 +88,23 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
         End Try
     End Sub
 
-    Private Sub updateInternalBook(ByVal a As String, ByVal b As Integer, ByVal c As Integer)
-        insertFromConsecutivos(a, b, c)
-        getNuevosCampos(a, b, c)
+    Private Sub updateInternalBook(ByVal bookName As String, ByVal templateId As Integer, ByVal blockId As Integer)
+        insertFromConsecutivos(bookName, templateId, blockId)
+        getNuevosCampos(bookName, templateId, blockId)
     End Sub
 
     ''' <summary>
-    ''' Registers in INTERNAL_BOOK_BLOQUE the fields of book a that are not registered yet: the BOOK_DOC
-    ''' fields under the template id b, the BOOK_DET fields under the block id c.
+    ''' Registers in INTERNAL_BOOK_BLOQUE the fields of the book that are not registered yet: the BOOK_DOC
+    ''' fields under the template id, the BOOK_DET fields under the block id.
     ''' </summary>
-    Private Sub getNuevosCampos(ByVal a As String, ByVal b As Integer, ByVal c As Integer)
+    Private Sub getNuevosCampos(ByVal bookName As String, ByVal templateId As Integer, ByVal blockId As Integer)
         Dim esquemas() As String = {"BOOK_DOC", "BOOK_DET"}
-        Dim claves() As Integer = {b, c}
+        Dim claves() As Integer = {templateId, blockId}
         Try
             Using cn As New SqlClient.SqlConnection(PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
                 cn.Open()
                 For i As Integer = 0 To 1
-                    For Each filEst As DataRow In getEstructura(a, esquemas(i)).Rows
+                    For Each filEst As DataRow In getEstructura(bookName, esquemas(i)).Rows
                         If filEst("NOMBRE_CAMPO").ToString().Trim() = String.Empty OrElse filEst("TIPO_VARIABLE").ToString().Trim() = String.Empty Then Continue For
                         Using cmd As New SqlClient.SqlCommand("IF NOT EXISTS (SELECT NOMBRE_CAMPO FROM INTERNAL_BOOK_BLOQUE WHERE ESTADO = 'ACTIVO' AND COD_BLOQ = @cod AND NOMBRE_CAMPO = @campo) " &
                                                               "INSERT INTO INTERNAL_BOOK_BLOQUE (COD_BLOQ, NOMBRE_CAMPO, NOMBRE_CLAVE, TIPO_DATO, ESTADO) VALUES (@cod, @campo, @clave, @tipo, 'ACTIVO')", cn)
@@ -127,12 +127,12 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
     ''' from 5, so the eleventh control sits at Y 205. The twelfth finds Y at 225, which exceeds
     ''' 220, so it starts a new column at X 305, Y 5.
     ''' </summary>
-    Private Sub insertFromConsecutivos(ByVal a As String, ByVal b As Integer, ByVal c As Integer)
-        Dim oBloqueQ As CLS_ControlBase
+    Private Sub insertFromConsecutivos(ByVal bookName As String, ByVal templateId As Integer, ByVal blockId As Integer)
+        Dim campo As CLS_ControlBase
         Dim X = 5, Y = 5
         Dim tIndex = 0
         Try
-            Dim result As DataTable = getEstructura(a, "BOOK_DOC")
+            Dim result As DataTable = getEstructura(bookName, "BOOK_DOC")
             If Not result Is Nothing AndAlso result.Rows.Count > 0 Then
 
                 For Each filEst As DataRow In result.Rows
@@ -140,28 +140,27 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                     ' type are skipped by the next check.
                     If filEst("NOMBRE_CAMPO").ToString().Trim() = String.Empty Then Continue For
                     If filEst("TIPO_VARIABLE").ToString().Trim() <> String.Empty Then
-                        Dim campo As CLS_ControlBase = New CLS_ControlBase()
-                        oBloqueQ = campo
+                        campo = New CLS_ControlBase()
                         ' These base fields get fixed settings and lengths in place of the type
                         ' mapping, so they never take a letter.
-                        If a.Trim().ToUpper = "CONSECUTIVOS" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "ID_REALIZADO" Then
-                            With oBloqueQ
+                        If bookName.Trim().ToUpper = "CONSECUTIVOS" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "ID_REALIZADO" Then
+                            With campo
                                 .TipoCampo = "N"
                                 .esCampoBase = "S"
                                 .Obligatorio = "S"
                                 .SoloLectura = "N"
                                 .Longitud = 4000
                             End With
-                        ElseIf a.Trim().ToUpper = "CONSECUTIVOS" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "IDJURIS" Then
-                            With oBloqueQ
+                        ElseIf bookName.Trim().ToUpper = "CONSECUTIVOS" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "IDJURIS" Then
+                            With campo
                                 .TipoCampo = "N"
                                 .esCampoBase = "S"
                                 .Obligatorio = "S"
                                 .SoloLectura = "N"
                                 .Longitud = 1000
                             End With
-                        ElseIf a.Trim().ToUpper = "TIPO_DOC" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "ID_DOC" Then
-                            With oBloqueQ
+                        ElseIf bookName.Trim().ToUpper = "TIPO_DOC" AndAlso filEst("NOMBRE_CAMPO").ToString().Trim().ToUpper = "ID_DOC" Then
+                            With campo
                                 .TipoCampo = "N"
                                 .esCampoBase = "S"
                                 .Longitud = 500
@@ -171,37 +170,36 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                             Dim typeVar As String = filEst("TIPO_VARIABLE").ToString().Trim().ToLower()
                             Select Case typeVar
                                 Case "int", "decimal", "smallint"
-                                    oBloqueQ.TipoCampo = "N"
+                                    campo.TipoCampo = "N"
                                 Case "datetime", "date"
-                                    oBloqueQ.TipoCampo = "D"
+                                    campo.TipoCampo = "D"
                                 Case "text", "varchar", "nvarchar", "char", "nchar", "ntext", "xml"
-                                    oBloqueQ.TipoCampo = "C"
+                                    campo.TipoCampo = "C"
                                     ' The counter advances even if this field is later rejected or
                                     ' its insert fails.
-                                    oBloqueQ.Letra = Chr(65 + conta_letra)
+                                    campo.Letra = Chr(65 + conta_letra)
                                     conta_letra += 1
                             End Select
                         End If
-                        ' campo and oBloqueQ refer to the same control.
                         If campo.TipoCampo.Trim() <> String.Empty Then
-                            oBloqueQ.ID_Plantilla = b
-                            oBloqueQ.Nombre = filEst("NOMBRE_CAMPO").ToString().Trim()
-                            oBloqueQ.Descripcion = filEst("DESC_CAMPO").ToString().Trim()
+                            campo.ID_Plantilla = templateId
+                            campo.Nombre = filEst("NOMBRE_CAMPO").ToString().Trim()
+                            campo.Descripcion = filEst("DESC_CAMPO").ToString().Trim()
                             ' Tab indexes step by four, giving 0, 4, 8 and so on.
-                            oBloqueQ.TabIndex = tIndex * 4
+                            campo.TabIndex = tIndex * 4
                             If Y > 220 Then
                                 Y = 5
                                 X += 300
                             End If
-                            oBloqueQ.Location = New Point(X, Y)
+                            campo.Location = New Point(X, Y)
                             ' This is a string comparison against "H", so at most eight character
                             ' fields fit in one block. The ninth gets "I" and is refused. The loop
                             ' goes on, and each later character field shows the same message.
-                            If oBloqueQ.Letra <= "H" Then
-                                Dim id_campoQ = oBloqueQ.Insert()
+                            If campo.Letra <= "H" Then
+                                Dim idCampo = campo.Insert()
                                 ' Position and tab index advance only after a successful insert,
                                 ' so a failed field leaves no gap in the layout.
-                                If id_campoQ > 0 Then
+                                If idCampo > 0 Then
                                     Y += 20
                                     tIndex += 1
                                 End If
@@ -209,7 +207,7 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                                 MessageBox.Show("No puede agregar más de 8 combos a un control tipo bloque (Consecutivo).")
                             End If
                         End If
-                        oBloqueQ = Nothing
+                        campo = Nothing
                     End If
                 Next
 
@@ -306,13 +304,13 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
     ''' the first active template row is read. CVE_PLA keys the consolidated fields and TIPO_BLOQ
     ''' keys the detail fields.
     ''' </summary>
-    Private Sub updateInternalBook(ByVal a As String)
+    Private Sub updateInternalBook(ByVal bookName As String)
         Dim estructuraDT As DataTable
         Dim filEst As DataRow
         Dim nuevosCampos As String = String.Empty
         Try
             Dim resultDT As DataTable
-            resultDT = SqlHelper.ExecuteDatatable("SELECT CVE_PLA, TIPO_BLOQ FROM [PLANTILLA] (NOLOCK) WHERE ESTADO = 'ACTIVO' AND DESC_DOC = '" & a.Trim().Replace("'", "''") & "'", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+            resultDT = SqlHelper.ExecuteDatatable("SELECT CVE_PLA, TIPO_BLOQ FROM [PLANTILLA] (NOLOCK) WHERE ESTADO = 'ACTIVO' AND DESC_DOC = '" & bookName.Trim().Replace("'", "''") & "'", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
             If Not resultDT Is Nothing AndAlso resultDT.Rows.Count > 0 Then
                 Dim codeDoc = resultDT.Rows(0)("CVE_PLA").ToString().Trim()
                 Dim blockType = resultDT.Rows(0)("TIPO_BLOQ").ToString().Trim()
@@ -320,7 +318,7 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                 ' an INSERT below.
                 If codeDoc.Trim() <> String.Empty AndAlso blockType.Trim() <> String.Empty Then
                     'Actualizmos la tabla consolidada
-                    estructuraDT = getEstructura(a, "BOOK_DOC")
+                    estructuraDT = getEstructura(bookName, "BOOK_DOC")
                     If Not estructuraDT Is Nothing AndAlso estructuraDT.Rows.Count > 0 Then
                         Dim internalBookBloquesDT As DataTable = SqlHelper.ExecuteDatatable("SELECT NOMBRE_CAMPO, NOMBRE_CLAVE FROM INTERNAL_BOOK_BLOQUE(NOLOCK) WHERE ESTADO = 'ACTIVO' AND COD_BLOQ = " & codeDoc & " ORDER BY 1 ASC", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
                         ' Here a failed lookup ends the whole method, so the detail step is
@@ -343,7 +341,7 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                     ' fields.
                     nuevosCampos = String.Empty
                     'Actualizamos la tabla detalle
-                    estructuraDT = getEstructura(a, "BOOK_DET")
+                    estructuraDT = getEstructura(bookName, "BOOK_DET")
                     If Not estructuraDT Is Nothing AndAlso estructuraDT.Rows.Count > 0 Then
                         Dim internalBookDetallesDT As DataTable = SqlHelper.ExecuteDatatable("SELECT NOMBRE_CAMPO, NOMBRE_CLAVE FROM INTERNAL_BOOK_BLOQUE(NOLOCK) WHERE ESTADO = 'ACTIVO' AND COD_BLOQ = " & blockType & " ORDER BY 1 ASC", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
                         If Not internalBookDetallesDT Is Nothing Then
@@ -358,10 +356,10 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
                         End If
                     End If
                 Else
-                    MessageBox.Show("No se encontró el bloque " & a & ". No se crearán los nuevos campos.")
+                    MessageBox.Show("No se encontró el bloque " & bookName & ". No se crearán los nuevos campos.")
                 End If
             Else
-                MessageBox.Show("No se encontró información relacionada al bloque " & a & ". No se crearán los nuevos campos.")
+                MessageBox.Show("No se encontró información relacionada al bloque " & bookName & ". No se crearán los nuevos campos.")
             End If
         Catch ex As Exception
             MessageBox.Show("Ocurrió un error en el método: " & ex.TargetSite.Name & "." & vbCrLf & vbCrLf & ex.Message, "Creando estructura del libro", MessageBoxButtons.OK, MessageBoxIcon.Error)
