@@ -751,16 +751,16 @@ Public Class CLS_ControlBase
         Dim cmdText As String = String.Empty
         Dim cmdType As String = String.Empty
         Dim sResp As Integer = 0
-        Dim ascii As Object
+        Dim newId As Object
 
 
         Try
 
             If isReservedName(Nombre.Trim) = False Then
 
-                Dim iBNG As String = Me.TipoCampo.Trim.ToUpper
+                Dim tipo As String = Me.TipoCampo.Trim.ToUpper
 
-                Select Case iBNG
+                Select Case tipo
                     Case "DATETIME", "INTEGER", "DECIMAL", "STRING", "N", "D", "C"
 
                         Select Case Me.TipoCampo.Trim.ToUpper
@@ -811,10 +811,10 @@ Public Class CLS_ControlBase
 
                 If cmdText.Trim <> String.Empty Then
 
-                    ascii = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteScalar(cmdText, LORVAVEX.PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
+                    newId = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteScalar(cmdText, LORVAVEX.PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK)
 
-                    If ascii IsNot Nothing AndAlso Not IsDBNull(ascii) Then
-                        sResp = CInt(ascii)
+                    If newId IsNot Nothing AndAlso Not IsDBNull(newId) Then
+                        sResp = CInt(newId)
                     End If
                 End If
             Else
@@ -835,9 +835,9 @@ Public Class CLS_ControlBase
         Dim sResp As Integer = 0
 
         Try
-            Dim iBNG As String = Me.TipoCampo.Trim.ToUpper
+            Dim tipo As String = Me.TipoCampo.Trim.ToUpper
 
-            Select Case iBNG
+            Select Case tipo
                 Case "DATETIME", "INTEGER", "DECIMAL", "STRING"
 
                     cmdText = "UPDATE baseNG_ControlesEbook SET descripcion = '" & sqlEscape(_descripcion) & "', posX = " & _
