@@ -818,8 +818,7 @@ Namespace eBook
                 ' rows they changed are returned as the method's value, or 0 when no statement was
                 ' built.
                 If Not query.Trim() = String.Empty Then
-                    Dim result As Integer = SqlHelper.ExecuteNonQuery(query, CONFIG.CONN_STRING_BOOK)
-                    reg = result
+                    reg = SqlHelper.ExecuteNonQuery(query, CONFIG.CONN_STRING_BOOK)
                 End If
 
                 Return reg

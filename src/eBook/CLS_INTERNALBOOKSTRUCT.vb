@@ -289,8 +289,7 @@ Partial Public Class CLS_INTERNALBOOKSTRUCT
     Public Shared Function getInternalBookId(ByVal bookName As String) As Integer
         Try
             If Not PROCNASA.[GLOBAL].CONFIG Is Nothing AndAlso PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK <> String.Empty Then
-                Dim objDoc = CType(SqlHelper.ExecuteScalar("SELECT CVE_DOC FROM DOCUMENTO (NOLOCK) WHERE ESTADO = 'ACTIVO' AND DESC_DOC = '" & Replace(bookName, "'", "''") & "'", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK), Integer)
-                Return objDoc
+                Return CType(SqlHelper.ExecuteScalar("SELECT CVE_DOC FROM DOCUMENTO (NOLOCK) WHERE ESTADO = 'ACTIVO' AND DESC_DOC = '" & Replace(bookName, "'", "''") & "'", PROCNASA.[GLOBAL].CONFIG.CONN_STRING_BOOK), Integer)
             Else
                 MessageBox.Show("Configure la conexión a la(s) base(s) de datos.", "Estructura de libro", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If

@@ -191,8 +191,7 @@ Public Class CLS_PLANTILLA
                 ' The import configuration is removed before the stored procedure runs. The same
                 ' id is passed twice as its first two arguments.
                 CLS_CONFIGIMPORTEXCEL.deleteConfig(Me.CVE_DOC)
-                Dim mDT As Integer = DataAccess.SqlHelper.ExecuteScalar("eb_save_import_configuration " & Me.CVE_DOC & "," & Me.CVE_DOC & ",4", [GLOBAL].CONFIG.CONN_STRING_BOOK)
-                Return mDT
+                Return DataAccess.SqlHelper.ExecuteScalar("eb_save_import_configuration " & Me.CVE_DOC & "," & Me.CVE_DOC & ",4", [GLOBAL].CONFIG.CONN_STRING_BOOK)
             Else
                 MessageBox.Show("El identificador no debe ser cero.", "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If

@@ -366,14 +366,11 @@ Namespace eBook
         ''' Valida la estructura del libro que almacena las pestañas de encabezado
         ''' </summary>
         Sub checkBookStruct()
-            Dim bkst As New CLS_INTERNALBOOKSTRUCT()
-
             Try
                 ' This test does not Trim the connection string, so a whitespace-only value passes
                 ' here while the other methods reject it.
                 If Not [GLOBAL].CONFIG Is Nothing AndAlso Not [GLOBAL].CONFIG.SystemConnectionString = String.Empty Then
-                    Dim bookname As String = CLS_TEMPLATEENCPAGES.bookName_
-                    CLS_INTERNALBOOKSTRUCT.checkBookStruct(bookname)
+                    CLS_INTERNALBOOKSTRUCT.checkBookStruct(bookName_)
                 Else
                     MessageBox.Show("No se ha establecido la cadena de conexión de sistema. Diríjase a la configuración de la aplicación.",
                                     "Minetra", MessageBoxButtons.OK, MessageBoxIcon.Information)
