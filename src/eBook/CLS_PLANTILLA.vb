@@ -168,7 +168,7 @@ Public Class CLS_PLANTILLA
     End Function
     Public Function Update() As Integer
         Try
-            Dim mDT As Integer
+            Dim mResult As Integer
             Using mConn As New SqlClient.SqlConnection([GLOBAL].CONFIG.CONN_STRING_BOOK)
                 ' ALTO_PNLENC and CVE_DOC are integers joined into the text. Only the description
                 ' is sent as a parameter, with Nothing sent as an empty string.
@@ -176,9 +176,9 @@ Public Class CLS_PLANTILLA
                 mCMD.CommandType = CommandType.Text
                 mCMD.Parameters.AddWithValue("@template_desc", If(Me.DESC_DOC, String.Empty))
                 mConn.Open()
-                mDT = mCMD.ExecuteScalar()
+                mResult = mCMD.ExecuteScalar()
             End Using
-            Return mDT
+            Return mResult
         Catch ee As Exception
             MessageBox.Show("Error en la función " & ee.TargetSite.Name & ". " & ee.Message, "Error Aplicación", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -595,7 +595,7 @@ Namespace eBook
             ' numrows stays 0 when the configuration or book lookup fails or an exception is
             ' caught. A result of 0 therefore covers both "nothing deleted" and an error.
             Dim cms As String
-            Dim ds As DataTable
+            Dim dt As DataTable
             Dim numrows As Integer
             Dim bookname As String = String.Empty
             Dim temname As String = String.Empty
@@ -603,11 +603,11 @@ Namespace eBook
             Try
                 If Not [GLOBAL].CONFIG Is Nothing AndAlso Not [GLOBAL].CONFIG.SystemConnectionString.Trim = String.Empty Then
                     cms = CLS_INTERNALBOOK.checkBookSql
-                    ds = SqlHelper.ExecuteDatatable(cms, [GLOBAL].CONFIG.SystemConnectionString)
-                    If ds IsNot Nothing Then
-                        If ds.Rows.Count > 0 Then
-                            bookname = ds.Rows(0)(CLS_INTERNALBOOK.LNGNAME_field).ToString.Trim
-                            temname = ds.Rows(0)(CLS_INTERNALBOOK.DESCRIPTION_field).ToString.Trim
+                    dt = SqlHelper.ExecuteDatatable(cms, [GLOBAL].CONFIG.SystemConnectionString)
+                    If dt IsNot Nothing Then
+                        If dt.Rows.Count > 0 Then
+                            bookname = dt.Rows(0)(CLS_INTERNALBOOK.LNGNAME_field).ToString.Trim
+                            temname = dt.Rows(0)(CLS_INTERNALBOOK.DESCRIPTION_field).ToString.Trim
                             If Not [GLOBAL].gUsuario Is Nothing Then
 
                                 If (Not ([GLOBAL].gUsuario.Login.Trim = String.Empty)) Then
