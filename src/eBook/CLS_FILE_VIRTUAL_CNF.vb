@@ -35,7 +35,6 @@ Namespace eBook
             Dim myDataSet As New DataSet(CONSTANTS.TABLE_NAME.CONF)
             Dim i As Integer
             Dim cantidad As Integer
-            Dim cont As Integer
 
             m_workSheetName = String.Empty
             m_bookName = String.Empty

@@ -652,7 +652,6 @@ Public Class CLS_TEMPLATEFILTERS
         Dim ctrols As New ArrayList
         Dim sFilters As String = String.Empty
         Dim txtSel As String = String.Empty
-        Dim CTRLBase As CTRL_SELFILTRO
         Dim CTRLPrg1 As CTRL_SELFILTRO = Nothing
 
         Try
@@ -766,9 +765,6 @@ Public Class CLS_TEMPLATEFILTERS
 
                         Dim filterString As String = String.Empty
 
-                        Dim field_type As String
-                        Dim filter_value As String
-
                         For Each r As DataRow In dt.Rows
                             txtSel = Filtro(r.Item("rtfd_typefield").ToString.Trim, r.Item("rtfd_field").ToString.Trim, r.Item("rtfd_operator").ToString.Trim, r.Item("rtfd_value").ToString.Trim)
                             If txtSel.Trim <> String.Empty Then
@@ -794,7 +790,6 @@ Public Class CLS_TEMPLATEFILTERS
         Dim sFilters As String = String.Empty
         Dim TxtSel As String = String.Empty
 
-        Dim CTRLBase As CTRL_SELFILTRO
         Dim CTRLPrg1 As CTRL_SELFILTRO = Nothing
 
         Dim i As Integer
@@ -928,9 +923,6 @@ Public Class CLS_TEMPLATEFILTERS
 
                         Dim filterString As String = String.Empty
 
-                        Dim field_type As String
-                        Dim filter_value As String
-
                         For Each r As DataRow In dt.Rows
                             TxtSel = Filtro(r.Item("rtfd_typefield").ToString.Trim, r.Item("rtfd_field").ToString.Trim, r.Item("rtfd_operator").ToString.Trim, r.Item("rtfd_value").ToString.Trim)
                             If TxtSel.Trim <> String.Empty Then
@@ -952,7 +944,6 @@ Public Class CLS_TEMPLATEFILTERS
 
     Private Shared Function Filtro(ByVal tipo As String, ByVal campo As String, ByVal operador As String, ByVal valor As String) As String
 
-        Dim TypeDeFiltro As String
         Dim FiltroString As String = String.Empty
         Dim res As String = String.Empty
         Try

@@ -62,9 +62,6 @@ Namespace eBook
             End If
             Return ret
         End Function
-        Private Function QuoteIdentifier(ByVal name As String) As String
-            Return "[" & name.Replace("]", "]]") & "]"
-        End Function
         Private Sub ExecuteWithAccount(ByVal sql As String, ByVal account As Object)
             Using cn As New SqlConnection(CONFIG.CONN_STRING_BOOK)
                 cn.Open()
