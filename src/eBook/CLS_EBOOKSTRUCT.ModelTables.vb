@@ -222,11 +222,11 @@ Partial Public Class CLS_EBOOKSTRUCT
                 .AllowNull = True
                 .IsIdentity = False
                 ' Style 112 renders a date as yyyymmdd, so only rows whose rendered date equals
-                ' NullString get the current date; rows holding a real date keep it. A NULL
+                ' cnNullString get the current date; rows holding a real date keep it. A NULL
                 ' SaveDate converts to NULL, the comparison is not true, and those rows are left
-                ' untouched. NullString is concatenated into the SQL text, so its value ends up
+                ' untouched. cnNullString is concatenated into the SQL text, so its value ends up
                 ' inside the quotes as written.
-                .InitializeQuery = "UPDATE {0} SET SaveDate = GETDATE() WHERE Convert(varchar(20), SaveDate, 112) = '" & NullString & "'"
+                .InitializeQuery = "UPDATE {0} SET SaveDate = GETDATE() WHERE Convert(varchar(20), SaveDate, 112) = '" & cnNullString & "'"
                 oDataTable.Rows.Add(oDatabaseSchemaRow)
             End With
 

@@ -7,7 +7,6 @@ Namespace eBook
         Public Const cnWildcard As String = "*"
         ''' <summary>A datetime that stands for "no date", as CONVERT(varchar, d, 112) renders it.</summary>
         Public Const cnNullString As String = "19000101"
-        Public Const NullString As String = cnNullString
 
         ' GetDatabaseSchema: table, key and message
         Public Const ksTBL_DEFAULT_TABLE_NAME As String = "DEFAULT_TABLE"
